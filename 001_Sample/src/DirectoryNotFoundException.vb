@@ -1,0 +1,18 @@
+''' <summary>
+''' Unrelated to System.IO.DirectoryNotFoundException. A catch for the System.IO type misses it.
+''' </summary>
+Public Class DirectoryNotFoundException
+    Inherits System.ApplicationException
+
+    Public Sub New()
+        MyBase.New()
+    End Sub
+
+    Public Sub New(ByVal message As String)
+        MyBase.New(message)
+    End Sub
+
+    Public Sub New(ByVal message As String, ByVal inner As Exception)
+        MyBase.New(message, inner)
+    End Sub
+End Class
