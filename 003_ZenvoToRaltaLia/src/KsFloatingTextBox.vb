@@ -257,6 +257,34 @@ Imports System.Drawing.Drawing2D
     Private Sub KsFloatingTextBox_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         Draw()
     End Sub
+    ''' <summary>
+    ''' Lays out the areas that MouseMove tests, BorderAreaWidth deep inside the edges: 0 top left,
+    ''' then clockwise to 7 left, and 8, the close area, just left of the top right corner. Then
+    ''' paints the rounded border band, with a cross in area 8 when the close button is visible.
+    ''' </summary>
+    Private Sub Draw()
+        Dim w As Integer = BorderAreaWidthA
+        RC2(0) = New Rectangle(0, 0, w, w)
+        RC2(1) = New Rectangle(w, 0, Me.Width - w * 2, w)
+        RC2(2) = New Rectangle(Me.Width - w, 0, w, w)
+        RC2(3) = New Rectangle(Me.Width - w, w, w, Me.Height - w * 2)
+        RC2(4) = New Rectangle(Me.Width - w, Me.Height - w, w, w)
+        RC2(5) = New Rectangle(w, Me.Height - w, Me.Width - w * 2, w)
+        RC2(6) = New Rectangle(0, Me.Height - w, w, w)
+        RC2(7) = New Rectangle(0, w, w, Me.Height - w * 2)
+        RC2(8) = New Rectangle(Me.Width - w * 2, 0, w, w)
+        Dim g As Graphics = Me.CreateGraphics
+        Dim pen As New Pen(BorderColorA, BorderWidthA)
+        Dim brush As New SolidBrush(BorderAreaColorA)
+        FillRoundedRectangle(g, pen, brush, New RectangleF(0, 0, Me.Width - 1, Me.Height - 1), RadiusA)
+        If CloseButtonVisibleA Then
+            g.DrawLine(pen, RC2(8).Left + 2, RC2(8).Top + 2, RC2(8).Right - 2, RC2(8).Bottom - 2)
+            g.DrawLine(pen, RC2(8).Left + 2, RC2(8).Bottom - 2, RC2(8).Right - 2, RC2(8).Top + 2)
+        End If
+        brush.Dispose()
+        pen.Dispose()
+        g.Dispose()
+    End Sub
     Private Sub FillRoundedRectangle(ByVal graphics As Graphics, ByVal pen As Pen, _
                                             ByVal backBrush As Brush, ByVal rect As RectangleF, _
                                             ByVal radius As Single)

@@ -264,7 +264,7 @@ Partial Public Class RaltaLia
                     ' Copy needs a selection; with nothing selected the clipboard keeps its old
                     ' content.
                     If TextBoxEditer.SelectionLength > 0 Then
-                        Clipboard.SetData(DataFormats.Text, TextBoxEditer.SelectedText)
+                        System.Windows.Forms.Clipboard.SetData(DataFormats.Text, TextBoxEditer.SelectedText)
                     End If
                 Case Keys.X '^X
                     ' Cut also needs a selection; with none, both the text and the clipboard are
@@ -274,7 +274,7 @@ Partial Public Class RaltaLia
                         ' the beginning. Example: "abcdef" with 3 characters selected from index 2
                         ' becomes "abf", caret at 2.
                         Dim SelectionStart As Integer = TextBoxEditer.SelectionStart
-                        Clipboard.SetData(DataFormats.Text, TextBoxEditer.SelectedText)
+                        System.Windows.Forms.Clipboard.SetData(DataFormats.Text, TextBoxEditer.SelectedText)
                         TextBoxEditer.Text = TextBoxEditer.Text.Remove(TextBoxEditer.SelectionStart, TextBoxEditer.SelectionLength)
                         TextBoxEditer.SelectionStart = SelectionStart
                     End If
@@ -286,7 +286,7 @@ Partial Public Class RaltaLia
                         Dim SelectionStart As Integer = TextBoxEditer.SelectionStart
                         ' GetText returns an empty string when the clipboard holds no text, so the
                         ' text stays as it was and the caret stays put.
-                        Dim AppendText As String = Clipboard.GetText
+                        Dim AppendText As String = System.Windows.Forms.Clipboard.GetText
                         TextBoxEditer.Text = TextBoxEditer.Text.Insert(TextBoxEditer.SelectionStart, AppendText)
                         TextBoxEditer.SelectionStart = SelectionStart + AppendText.Length
                     Else
@@ -294,7 +294,7 @@ Partial Public Class RaltaLia
                         ' goes in at the saved start. Example: "abcdef", start 1, length 2,
                         ' clipboard "Z" gives "adef", then "aZdef", caret at 2.
                         Dim SelectionStart As Integer = TextBoxEditer.SelectionStart
-                        Dim AppendText As String = Clipboard.GetText
+                        Dim AppendText As String = System.Windows.Forms.Clipboard.GetText
                         TextBoxEditer.Text = TextBoxEditer.Text.Remove(TextBoxEditer.SelectionStart, TextBoxEditer.SelectionLength)
                         ' The saved start is used because the assignment on the line above has
                         ' already moved the caret.

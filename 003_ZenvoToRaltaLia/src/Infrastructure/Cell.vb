@@ -871,24 +871,24 @@ Namespace Infrastructure
                             ' right borders stay as they were even when they now lie inside the
                             ' block.
                             If CKG.Cell(R, C).TopFrameStyle.Color <> TopFrameStyle.Color Then CKG.Cell(R, C).TopFrameStyle.Color = TopFrameStyle.Color
-                            If CKG.Cell(R, C).TopFrameStyle.CompoundArray <> TopFrameStyle.CompoundArray Then CKG.Cell(R, C).TopFrameStyle.CompoundArray = TopFrameStyle.CompoundArray
+                            If CKG.Cell(R, C).TopFrameStyle.CompoundArray IsNot TopFrameStyle.CompoundArray Then CKG.Cell(R, C).TopFrameStyle.CompoundArray = TopFrameStyle.CompoundArray
                             If CKG.Cell(R, C).TopFrameStyle.Width <> TopFrameStyle.Width Then CKG.Cell(R, C).TopFrameStyle.Width = TopFrameStyle.Width
                         End If
                         If C = Me.Col1 Then
                             If CKG.Cell(R, C).LeftFrameStyle.Color <> LeftFrameStyle.Color Then CKG.Cell(R, C).LeftFrameStyle.Color = LeftFrameStyle.Color
-                            If CKG.Cell(R, C).LeftFrameStyle.CompoundArray <> LeftFrameStyle.CompoundArray Then CKG.Cell(R, C).LeftFrameStyle.CompoundArray = LeftFrameStyle.CompoundArray
+                            If CKG.Cell(R, C).LeftFrameStyle.CompoundArray IsNot LeftFrameStyle.CompoundArray Then CKG.Cell(R, C).LeftFrameStyle.CompoundArray = LeftFrameStyle.CompoundArray
                             If CKG.Cell(R, C).LeftFrameStyle.Width <> LeftFrameStyle.Width Then CKG.Cell(R, C).LeftFrameStyle.Width = LeftFrameStyle.Width
 
                         End If
                         If R = Me.Row1 + mdown Then
                             If CKG.Cell(R, C).BottomFrameStyle.Color <> BottomFrameStyle.Color Then CKG.Cell(R, C).BottomFrameStyle.Color = BottomFrameStyle.Color
-                            If CKG.Cell(R, C).BottomFrameStyle.CompoundArray <> BottomFrameStyle.CompoundArray Then CKG.Cell(R, C).BottomFrameStyle.CompoundArray = BottomFrameStyle.CompoundArray
+                            If CKG.Cell(R, C).BottomFrameStyle.CompoundArray IsNot BottomFrameStyle.CompoundArray Then CKG.Cell(R, C).BottomFrameStyle.CompoundArray = BottomFrameStyle.CompoundArray
                             If CKG.Cell(R, C).BottomFrameStyle.Width <> BottomFrameStyle.Width Then CKG.Cell(R, C).BottomFrameStyle.Width = BottomFrameStyle.Width
 
                         End If
                         If C = Me.Col1 + mright Then
                             If CKG.Cell(R, C).RightFrameStyle.Color <> RightFrameStyle.Color Then CKG.Cell(R, C).RightFrameStyle.Color = RightFrameStyle.Color
-                            If CKG.Cell(R, C).RightFrameStyle.CompoundArray <> RightFrameStyle.CompoundArray Then CKG.Cell(R, C).RightFrameStyle.CompoundArray = RightFrameStyle.CompoundArray
+                            If CKG.Cell(R, C).RightFrameStyle.CompoundArray IsNot RightFrameStyle.CompoundArray Then CKG.Cell(R, C).RightFrameStyle.CompoundArray = RightFrameStyle.CompoundArray
                             If CKG.Cell(R, C).RightFrameStyle.Width <> RightFrameStyle.Width Then CKG.Cell(R, C).RightFrameStyle.Width = RightFrameStyle.Width
 
                         End If

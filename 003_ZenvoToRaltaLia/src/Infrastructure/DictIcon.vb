@@ -16,10 +16,10 @@ Namespace Infrastructure
         End Property
 
         Private CKG As RaltaLia, CkgKsFunc As ZenneRen
-        Private ReadOnly DictionaryA As New Generic.Dictionary(Of Int64, Drawing.Icon), DictionaryRC As New Generic.Dictionary(Of Int64, RCValue)
+        Private ReadOnly DictionaryA As New Generic.Dictionary(Of Int64, System.Drawing.Icon), DictionaryRC As New Generic.Dictionary(Of Int64, RCValue)
         Private BitFlgA As Int64
 
-        Friend Function TryGetRowValue(ByVal row As Int32, ByRef value As Drawing.Icon, ByRef priorityOrder As Int32) As Boolean
+        Friend Function TryGetRowValue(ByVal row As Int32, ByRef value As System.Drawing.Icon, ByRef priorityOrder As Int32) As Boolean
             Dim RcValue As New RCValue
             ' Row entries are keyed with column -1.
             If DictionaryRC.TryGetValue(CkgKsFunc.KeyInt64(row, -1, CellKind.Row), RcValue) Then
@@ -31,7 +31,7 @@ Namespace Infrastructure
             End If
         End Function
 
-        Friend Function TryGetColValue(ByVal Col As Int32, ByRef value As Drawing.Icon, ByRef priorityOrder As Int32) As Boolean
+        Friend Function TryGetColValue(ByVal Col As Int32, ByRef value As System.Drawing.Icon, ByRef priorityOrder As Int32) As Boolean
             Dim RcValue As New RCValue
             ' Column entries are keyed with row -1.
             If DictionaryRC.TryGetValue(CkgKsFunc.KeyInt64(-1, Col, CellKind.Column), RcValue) Then
@@ -42,11 +42,11 @@ Namespace Infrastructure
                 Return False
             End If
         End Function
-        Friend Function TryGetCellValue(ByVal row As Int32, ByVal col As Int32, ByRef value As Drawing.Icon) As Boolean
+        Friend Function TryGetCellValue(ByVal row As Int32, ByVal col As Int32, ByRef value As System.Drawing.Icon) As Boolean
             Return DictionaryA.TryGetValue(CkgKsFunc.KeyInt64(row, col, CellKind.Cell), value)
         End Function
 
-        Friend Function GetValue(ByVal row As Int32, ByVal col As Int32, ByVal cellTypeA As CellKind) As Drawing.Icon
+        Friend Function GetValue(ByVal row As Int32, ByVal col As Int32, ByVal cellTypeA As CellKind) As System.Drawing.Icon
             Select Case cellTypeA
                 Case CellKind.Row, CellKind.Column
                     Dim RcValue As New RCValue
@@ -58,7 +58,7 @@ Namespace Infrastructure
                     End If
 
                 Case CellKind.Cell
-                    Dim ValueA As Drawing.Icon = Nothing
+                    Dim ValueA As System.Drawing.Icon = Nothing
                     ' A cell's own icon always takes precedence over row, column and default
                     ' icons.
                     If DictionaryA.TryGetValue(CkgKsFunc.KeyInt64(row, col, cellTypeA), ValueA) Then Return ValueA
@@ -95,7 +95,7 @@ Namespace Infrastructure
         End Function
 
         Friend Sub Edit(ByVal row As Int32, ByVal col As Int32, ByVal cellTypeA As CellKind, _
-                        ByVal newValue As Drawing.Icon)
+                        ByVal newValue As System.Drawing.Icon)
             Select Case cellTypeA
                 Case CellKind.Row, CellKind.Column
                     Dim key As Int64 = CkgKsFunc.KeyInt64(row, col, cellTypeA)
@@ -194,7 +194,7 @@ Namespace Infrastructure
         Friend Sub Add(ByVal firstIndex As Int32, ByVal counts As Int32, ByVal cellTypeA As CellKind)
             Dim key1 As Int64, key2 As Int64
             Dim col As Int32, key_index As Int32, row As Int32, RcValue As New RCValue
-            Dim Value As Drawing.Icon = Nothing
+            Dim Value As System.Drawing.Icon = Nothing
             Dim keyArray As Int64() = Nothing
             Select Case cellTypeA
                 Case CellKind.Row
@@ -335,7 +335,7 @@ Namespace Infrastructure
         Friend Sub Remove(ByVal firstIndex As Int32, ByVal lastIndex As Int32, ByVal cellTypeA As CellKind)
             Dim key1 As Int64, key2 As Int64
             Dim col As Int32, key_index As Int32, row As Int32, RcValue As New RCValue
-            Dim Value As Drawing.Icon = Nothing
+            Dim Value As System.Drawing.Icon = Nothing
             Dim keyArray As Int64() = Nothing
             Select Case cellTypeA
                 Case CellKind.Row
@@ -473,10 +473,10 @@ Namespace Infrastructure
         ''' stored entry.
         ''' </summary>
         Private Structure RCValue
-            Friend Value As Drawing.Icon
+            Friend Value As System.Drawing.Icon
             Friend PriorityOrder As Int32
         End Structure
-        Private TemplateVal As Drawing.Icon = Nothing
+        Private TemplateVal As System.Drawing.Icon = Nothing
         Private FramePosA As FramePosition
 
 

@@ -7,7 +7,7 @@ Namespace Infrastructure
     Friend Class DictInt32
 
         Dim CKG As RaltaLia
-        Dim CkgKsFunc As ZenvoTo.RaltaLia.ZenneRen
+        Dim CkgKsFunc As ZenneRen
 
         Private DictionaryA As New Dictionary(Of Long, Int32)
         Private DictionaryRC As New Dictionary(Of Long, RCValue)

@@ -597,7 +597,7 @@ Friend Class DictSingle
                    Optional ByVal framePosition As FramePosition = FramePosition.NotFrame)
 
         Me.CKG = RaltaLiaA
-        Me.CkgKsFunc = RaltaLiaA.ZenneRen()
+        Me.CkgKsFunc = RaltaLiaA.ZenneRen
         ' 2 ^ bitFlg yields a single-bit mask; for example, bitFlg 3 gives 8. CLng throws
         ' OverflowException for bitFlg 63 and above.
         Me.BitFlgA = CLng(2 ^ bitFlg)

@@ -141,7 +141,7 @@ Namespace Infrastructure
         End Sub
 
 
-        Private Sub Delete(ByVal key As Int64, ByVal cellTypeA As CellKind)
+        Private Overloads Sub Delete(ByVal key As Int64, ByVal cellTypeA As CellKind)
             DelByDicIndex(key)
             ' The key's bit in the grid's flag map is cleared together with the value, so the two
             ' stay in step.

@@ -22,6 +22,28 @@ Namespace Infrastructure
 #End Region
 
 #Region "DrawCells"
+        ''' <summary>
+        ''' Draws every laid-out position: all back colours first, then the content of plain cells
+        ''' and merge anchors, then the frames, so that no fill covers a line drawn before it.
+        ''' </summary>
+        Private Sub DrawCells()
+            For DFB_LoopR = 0 To Me.DAT_ArrayCell.GetUpperBound(0)
+                For DFB_LoopC = 0 To Me.DAT_ArrayCell.GetUpperBound(1)
+                    Me.DrawCellBackColor(DFB_LoopR, DFB_LoopC)
+                Next
+            Next
+            For DFB_LoopR = 0 To Me.DAT_ArrayCell.GetUpperBound(0)
+                For DFB_LoopC = 0 To Me.DAT_ArrayCell.GetUpperBound(1)
+                    DFB_DAT_ArrayCell = Me.DAT_ArrayCell(DFB_LoopR, DFB_LoopC)
+                    If DFB_DAT_ArrayCell.MergeData.IsMerged = False Then Me.DrawCell(DFB_DAT_ArrayCell)
+                Next
+            Next
+            For DFB_LoopR = 0 To Me.DAT_ArrayCell.GetUpperBound(0)
+                For DFB_LoopC = 0 To Me.DAT_ArrayCell.GetUpperBound(1)
+                    Me.DrawFrame(DFB_LoopR, DFB_LoopC)
+                Next
+            Next
+        End Sub
 #End Region
 
 
@@ -172,30 +194,30 @@ Namespace Infrastructure
 
             Select Case CKG.DicIconSize.GetValue(rectStyle.RowIndex, rectStyle.ColIndex, CellKind.Cell)
                 ' Auto uses the icon's own height, so rectStyle.Icon must be set.
-                Case ZenvoTo.RaltaLia.IconSize.Auto
+                Case IconSizes.FixOriginSize
                     Me.DI_IconRect.Height = rectStyle.Icon.Height
-                Case ZenvoTo.RaltaLia.IconSize.Pix16
+                Case IconSizes.Fix16
                     Me.DI_IconRect.Height = 16
-                Case ZenvoTo.RaltaLia.IconSize.Pix24
+                Case IconSizes.Fix24
                     Me.DI_IconRect.Height = 24
-                Case ZenvoTo.RaltaLia.IconSize.Pix32
+                Case IconSizes.Fix32
                     Me.DI_IconRect.Height = 32
-                Case ZenvoTo.RaltaLia.IconSize.Pix48
+                Case IconSizes.Fix48
                     Me.DI_IconRect.Height = 48
-                Case ZenvoTo.RaltaLia.IconSize.Pix80
+                Case IconSizes.Fix72
                     Me.DI_IconRect.Height = 72
-                Case ZenvoTo.RaltaLia.IconSize.Pix96
+                Case IconSizes.Fix96
                     Me.DI_IconRect.Height = 96
-                Case ZenvoTo.RaltaLia.IconSize.Pix128
+                Case IconSizes.Fix128
                     Me.DI_IconRect.Height = 128
-                Case ZenvoTo.RaltaLia.IconSize.Pix192
+                Case IconSizes.Fix192
                     Me.DI_IconRect.Height = 192
-                Case ZenvoTo.RaltaLia.IconSize.Pix256
+                Case IconSizes.Fix256
                     Me.DI_IconRect.Height = 256
                 ' Takes the largest step from 8 to 256 that is below the shorter side of the value
                 ' area, but never more than the icon's own height. Example: a 40x30 area gives 24.
                 ' Below 8, the shorter side is used as is.
-                Case ZenvoTo.RaltaLia.IconSize.Original
+                Case IconSizes.ResizeOriginSize
                     If ValueAreaRect.Height > ValueAreaRect.Width Then
                         Me.DI_Hw = ValueAreaRect.Width
                     Else
@@ -219,7 +241,7 @@ Namespace Infrastructure
                     End If
                 ' The OriginalUnder sizes use the same steps but stop at the named size, and they
                 ' are not limited by the icon's own height.
-                Case ZenvoTo.RaltaLia.IconSize.OriginalUnderPix16x16
+                Case IconSizes.Resize16
                     If ValueAreaRect.Height > ValueAreaRect.Width Then
                         Me.DI_Hw = ValueAreaRect.Width
                     Else
@@ -230,7 +252,7 @@ Namespace Infrastructure
                         Case Is < 16 : Me.DI_IconRect.Height = 8
                         Case Else : Me.DI_IconRect.Height = 16
                     End Select
-                Case ZenvoTo.RaltaLia.IconSize.OriginalUnderPix24x24
+                Case IconSizes.Resize24
                     If ValueAreaRect.Height > ValueAreaRect.Width Then
                         Me.DI_Hw = ValueAreaRect.Width
                     Else
@@ -242,7 +264,7 @@ Namespace Infrastructure
                         Case Is < 24 : Me.DI_IconRect.Height = 16
                         Case Else : Me.DI_IconRect.Height = 24
                     End Select
-                Case ZenvoTo.RaltaLia.IconSize.OriginalUnderPix32x32
+                Case IconSizes.Resize32
                     If ValueAreaRect.Height > ValueAreaRect.Width Then
                         Me.DI_Hw = ValueAreaRect.Width
                     Else
@@ -255,7 +277,7 @@ Namespace Infrastructure
                         Case Is < 32 : Me.DI_IconRect.Height = 24
                         Case Else : Me.DI_IconRect.Height = 32
                     End Select
-                Case ZenvoTo.RaltaLia.IconSize.OriginalUnderPix48x48
+                Case IconSizes.Resize48
                     If ValueAreaRect.Height > ValueAreaRect.Width Then
                         Me.DI_Hw = ValueAreaRect.Width
                     Else
@@ -269,7 +291,7 @@ Namespace Infrastructure
                         Case Is < 48 : Me.DI_IconRect.Height = 32
                         Case Else : Me.DI_IconRect.Height = 48
                     End Select
-                Case ZenvoTo.RaltaLia.IconSize.OriginalUnderPix80x80
+                Case IconSizes.Resize72
                     If ValueAreaRect.Height > ValueAreaRect.Width Then
                         Me.DI_Hw = ValueAreaRect.Width
                     Else
@@ -284,7 +306,7 @@ Namespace Infrastructure
                         Case Is < 72 : Me.DI_IconRect.Height = 48
                         Case Else : Me.DI_IconRect.Height = 72
                     End Select
-                Case ZenvoTo.RaltaLia.IconSize.OriginalUnderPix96x96
+                Case IconSizes.Resize96
                     If ValueAreaRect.Height > ValueAreaRect.Width Then
                         Me.DI_Hw = ValueAreaRect.Width
                     Else
@@ -300,7 +322,7 @@ Namespace Infrastructure
                         Case Is < 96 : Me.DI_IconRect.Height = 72
                         Case Else : Me.DI_IconRect.Height = 96
                     End Select
-                Case ZenvoTo.RaltaLia.IconSize.OriginalUnderPix128x128
+                Case IconSizes.Resize128
                     If ValueAreaRect.Height > ValueAreaRect.Width Then
                         Me.DI_Hw = ValueAreaRect.Width
                     Else
@@ -317,7 +339,7 @@ Namespace Infrastructure
                         Case Is < 128 : Me.DI_IconRect.Height = 96
                         Case Else : Me.DI_IconRect.Height = 128
                     End Select
-                Case ZenvoTo.RaltaLia.IconSize.OriginalUnderPix192x192
+                Case IconSizes.Resize192
                     If ValueAreaRect.Height > ValueAreaRect.Width Then
                         Me.DI_Hw = ValueAreaRect.Width
                     Else
@@ -335,7 +357,7 @@ Namespace Infrastructure
                         Case Is < 192 : Me.DI_IconRect.Height = 128
                         Case Else : Me.DI_IconRect.Height = 192
                     End Select
-                Case ZenvoTo.RaltaLia.IconSize.OriginalUnderPix256x256
+                Case IconSizes.Resize256
                     If ValueAreaRect.Height > ValueAreaRect.Width Then
                         Me.DI_Hw = ValueAreaRect.Width
                     Else
@@ -563,7 +585,7 @@ Namespace Infrastructure
             If Me.CKG.DicGrid.Rows > 0 AndAlso Me.CKG.DicGrid.Cols > 0 Then
 
                 '描画位置を計算する
-                Me.CalculationA.a()
+                Me.CalculationA.Calculate()
                 '画面や印刷物に表示すべきデータを用意する
                 Me.MakeDataForCell()
                 '描画する前にフォーカスの再計算が必要であれば再計算する

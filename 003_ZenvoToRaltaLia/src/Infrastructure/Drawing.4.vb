@@ -3,6 +3,10 @@ Namespace Infrastructure
 
     Partial Public Class Drawing
 
+        Private Function ColorLightnessChange(ByVal originColor As Color, ByVal ratio As Single) As Color
+            Return CkgKsFunc.ColorLightnessChange(originColor, ratio)
+        End Function
+
 
         ''' <summary>
         ''' Draws the four border lines of the cell at DF_RowPos, DF_ColPos on BGraphics, then the

@@ -429,8 +429,8 @@ Partial Public Class Drawing
             Do While True
                 ' Any error in a scroll step jumps to ExitDoPan and leaves the loop.
                 On Error GoTo ExitDoPan
-                Direction = CKG.PointToClient(MousePosition).X - PanCenterLocationA.X
-                SlopeY = CKG.PointToClient(MousePosition).Y - PanCenterLocationA.Y
+                Direction = CKG.PointToClient(Control.MousePosition).X - PanCenterLocationA.X
+                SlopeY = CKG.PointToClient(Control.MousePosition).Y - PanCenterLocationA.Y
                 ' There is a dead zone of 22 pixels on each side of the start point. Inside it,
                 ' only the idle cursor is shown.
                 If (DAT_HorizontalScrollVisible And (Direction < -22 Or Direction > 22)) _
@@ -665,27 +665,6 @@ ExitDoPan:
             End If
         Next
         Return CKG.FixedRows
-    End Function
-    ''' <summary>
-    ''' The same walk as for rows, but over visible column widths against AreaRect2.Width.
-    ''' </summary>
-    Friend Function PreviewLargeDecrementCol(ByVal leftCol As Integer) As Integer
-        Dim Index As Integer
-        Dim BuiltWidthA As Integer
-        For Index = 0 To CKG.FixedCols - 1
-            If CKG.DicVisible.GetValue(-1, Index, CellKind.Col) Then
-                BuiltWidthA += CKG.DicWidth.GetValue(-1, Index, CellKind.Col)
-            End If
-        Next
-        For Index = leftCol To CKG.FixedCols Step -1
-            If CKG.DicVisible.GetValue(-1, Index, CellKind.Col) Then
-                BuiltWidthA += CKG.DicWidth.GetValue(-1, Index, CellKind.Col)
-                If BuiltWidthA >= DAT_GridFlameStyle.AreaRect2.Width Then
-                    Return Index + 1
-                End If
-            End If
-        Next
-        Return CKG.FixedCols
     End Function
     '
     ' スクロール位置の計算に関するクラス

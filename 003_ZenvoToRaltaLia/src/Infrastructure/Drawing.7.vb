@@ -60,7 +60,7 @@ Namespace Infrastructure
 #End If
                 MarginsA = value
                 ' Redraws after the assignment so that drawing uses the new margins.
-                CKG.DrawingA.Draw(True)
+                CKG.DrawingA.Draw()
             End Set
         End Property
 #End Region 'CODE
@@ -495,8 +495,8 @@ End Namespace
 ''' </summary>
 Public Class CellChangeEventArgs
     Inherits EventArgs
-    Private CKG As Infrastructure.RaltaLia
-    Sub New(ByVal RaltaLiaA As Infrastructure.RaltaLia)
+    Private CKG As RaltaLia
+    Sub New(ByVal RaltaLiaA As RaltaLia)
         CKG = RaltaLiaA
     End Sub
 #Region "IntensivePropeties"
@@ -680,14 +680,14 @@ End Class
 #Region "ResizeEventArgs"
 Public Class ResizeEventArgs
     Inherits EventArgs
-    Private CKG As Infrastructure.RaltaLia
-    Sub New(ByVal RaltaLiaA As Infrastructure.RaltaLia)
+    Private CKG As RaltaLia
+    Sub New(ByVal RaltaLiaA As RaltaLia)
         CKG = RaltaLiaA
     End Sub
 #Region "IntensivePropeties"
     Friend RowA As Integer
     Friend ColA As Integer
-    Friend SplitA As Infrastructure.HV
+    Friend SplitA As HV
 #End Region 'IntensivePropeties
 #Region "ExtensionPropeties"
     Friend CancelA As Boolean
@@ -705,7 +705,7 @@ Public Class ResizeEventArgs
             Return ColA
         End Get
     End Property
-    Public ReadOnly Property Split() As Infrastructure.HV
+    Public ReadOnly Property Split() As HV
         Get
 
             Return SplitA
@@ -739,8 +739,8 @@ End Class
 #Region "ExitEditableEventArgs"
 Public Class ExitEditableEventArgs
     Inherits EventArgs
-    Private CKG As Infrastructure.RaltaLia
-    Sub New(ByVal RaltaLiaA As Infrastructure.RaltaLia)
+    Private CKG As RaltaLia
+    Sub New(ByVal RaltaLiaA As RaltaLia)
         CKG = RaltaLiaA
     End Sub
 #Region "IntensivePropeties"
@@ -802,8 +802,8 @@ End Class
 #Region "EnterEditableEventArgs"
 Public Class EnterEditableEventArgs
     Inherits EventArgs
-    Private CKG As Infrastructure.RaltaLia
-    Sub New(ByVal RaltaLiaA As Infrastructure.RaltaLia)
+    Private CKG As RaltaLia
+    Sub New(ByVal RaltaLiaA As RaltaLia)
         CKG = RaltaLiaA
     End Sub
 #Region "IntensivePropeties"
@@ -848,8 +848,8 @@ End Class
 #Region "ExitCommentEditableEventArgs"
 Public Class ExitCommentEditableEventArgs
     Inherits EventArgs
-    Private CKG As Infrastructure.RaltaLia
-    Sub New(ByVal RaltaLiaA As Infrastructure.RaltaLia)
+    Private CKG As RaltaLia
+    Sub New(ByVal RaltaLiaA As RaltaLia)
         CKG = RaltaLiaA
     End Sub
 #Region "IntensivePropeties"
@@ -893,8 +893,8 @@ End Class
 #Region "EnterCommentEditableEventArgs"
 Public Class EnterCommentEditableEventArgs
     Inherits EventArgs
-    Private CKG As Infrastructure.RaltaLia
-    Sub New(ByVal RaltaLiaA As Infrastructure.RaltaLia)
+    Private CKG As RaltaLia
+    Sub New(ByVal RaltaLiaA As RaltaLia)
         CKG = RaltaLiaA
     End Sub
 #Region "IntensivePropeties"
@@ -932,8 +932,8 @@ End Class
 #Region "SortEventArgs"
 Public Class SortEventArgs
     Inherits EventArgs
-    Private CKG As Infrastructure.RaltaLia
-    Sub New(ByVal RaltaLiaA As Infrastructure.RaltaLia)
+    Private CKG As RaltaLia
+    Sub New(ByVal RaltaLiaA As RaltaLia)
         CKG = RaltaLiaA
     End Sub
 #Region "IntensivePropeties"
@@ -968,7 +968,7 @@ Public Class SortEventArgs
     Private key1A, key2A, key3A As Integer
     Private key1orderA, key2orderA, key3orderA As SortOrder
     Private key1sorttypeA, key2sorttypeA, key3sorttypeA As SortType
-    Private HVA As Infrastructure.HV
+    Private HVA As HV
     Public Property key1() As Integer
         Get
             Return key1A
@@ -1058,12 +1058,12 @@ Public Class SortEventArgs
             key3sorttypeA = value
         End Set
     End Property
-    Public Property HV() As Infrastructure.HV
+    Public Property HV() As HV
         Get
 
             Return HVA
         End Get
-        Set(ByVal value As Infrastructure.HV)
+        Set(ByVal value As HV)
 
             HVA = value
         End Set
@@ -1075,8 +1075,8 @@ End Class
 #Region "ContextMenuStripClickEventArgs"
 Public Class ContextMenuStripClickEventArgs
     Inherits EventArgs
-    Private CKG As Infrastructure.RaltaLia
-    Sub New(ByVal RaltaLiaA As Infrastructure.RaltaLia)
+    Private CKG As RaltaLia
+    Sub New(ByVal RaltaLiaA As RaltaLia)
         CKG = RaltaLiaA
     End Sub
 #Region "IntensivePropeties"
@@ -1222,7 +1222,7 @@ Namespace Infrastructure
 #Region "ExecuteAddIn"
     Friend Class ExecuteAddIn
 
-        Private CKG As Infrastructure.RaltaLia
+        Private CKG As RaltaLia
 
         ''' <summary>
         ''' Passes the grid and the target graphics to the add-in object held in DrawingA.
@@ -1233,7 +1233,7 @@ Namespace Infrastructure
         Friend Sub AddInForFirstOfDraw(ByVal GraphicsA As Graphics)
             CKG.DrawingA.AddInForFirstOfDrawA.Draw(CKG, GraphicsA)
         End Sub
-        Friend Sub New(ByVal RaltaLiaA As Infrastructure.RaltaLia)
+        Friend Sub New(ByVal RaltaLiaA As RaltaLia)
             CKG = RaltaLiaA
         End Sub
     End Class

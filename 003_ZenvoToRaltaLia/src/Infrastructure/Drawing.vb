@@ -11,19 +11,14 @@ Partial Public Class Drawing
     ''' Holds the grid's drawing settings and the shared pens, brushes and points that the drawing
     ''' routines reuse on each paint.
     ''' </summary>
-    Private CKG As RaltaLia
-    Private CkgKsFunc As ZenneRen
 
-    Friend CalculationA As Calculation
 
     Friend AddInForEndOfDrawA As Object
     Friend AddInForFirstOfDrawA As Object
 
 #Region "Drawing and Buffering"
     Private GraphicA As Graphics
-    Private BufferedGContext As BufferedGraphicsContext
     Private BufferedG As BufferedGraphics
-    Private BGraphics As Graphics
 
     Private IsNowDrawing As Boolean
     Private IsNowScrolling As Boolean
@@ -32,12 +27,10 @@ Partial Public Class Drawing
     Private DI_IconRect As Rectangle
     Private DI_IconPoint As Point
     Private DI_SolidBrush As SolidBrush
-    Private DI_BitmapA As Image
     Private DI_IconRect2 As Rectangle
 
     Private DFB_LoopR As Integer
     Private DFB_LoopC As Integer
-    Private DFB_DAT_ArrayCell As Drawing.RectangleStyle
 
     Private DWP_Rect As RectangleF
     Private DWP_ImageRect As RectangleF
@@ -57,7 +50,6 @@ Partial Public Class Drawing
     ''' Each column holds one placed merge: index 0 is the row, 1 the col, 2 rowPos and 3 colPos.
     ''' See AddMergeAlready.
     ''' </summary>
-    Private MC_AlreadyMerge(,) As Integer
     Private MC_RowIndex As Integer
     Private MC_ColIndex As Integer
 
@@ -94,8 +86,6 @@ Partial Public Class Drawing
     ''' </summary>
     Private DOF_RectForShadow As Rectangle
 
-    Private DOF_RectForMargins As Rectangle
-    Private DOF_BrushForMargins As SolidBrush
 
     Private DOF_RightLinePoints As LinePoints
     Private DOF_BottomLinePoints As LinePoints
@@ -111,7 +101,6 @@ Partial Public Class Drawing
     Private DC_Pen As Pen
 
     Private DC_String As String
-    Private DC_CommentPoint() As Point
     Private DC_SmallWidthOrHeight As Integer
 
     Private DC_WallPaper As Image
@@ -124,7 +113,6 @@ Partial Public Class Drawing
     Private DC_IsParseErr As Boolean
     Private DC_CheckBoxPoint As Point
 
-    Private DC_GradientLine() As LinePoints
     Private DC_LoopI As Integer
     Private DC_BarVal As Single
     Private DC_BoolErr As Boolean
@@ -179,16 +167,11 @@ Partial Public Class Drawing
 
     '*****for Property*****
     'row or col property
-    Friend DAT_ArrayRow() As RCDat
-    Friend DAT_ArrayCol() As RCDat
 
     'grid flame style
-    Friend DAT_GridFlameStyle As Drawing.RectangleStyle
     'cell style
-    Friend DAT_ArrayCell(,) As Drawing.RectangleStyle
 
     'IndexToPosition dictionary
-    Friend DAT_DicIndexToPosition As DictIndexToPosition
 
     'ScrollBar Visible
     Private DAT_VerticalScrollVisible As Boolean
@@ -215,14 +198,9 @@ Partial Public Class Drawing
     Private PriorityLineA As HV
     Private ShadowColorRatioA As Single
     Private BrightColorRatioA As Single
-    Private ShadowBackColorGradientA() As Single
-    Private BrightBackColorGradientA() As Single
 
-    Private MarginsA As Printing.Margins
     Friend PanVisibleA As Boolean
     Private PanCenterLocationA As Point
-    Friend PanSpeedA As Integer
-    Private ShadowStyleA As ShadowStyles
     Friend PanningA As Boolean
 
     Private VScrollBarLargeChangeA As Integer
@@ -230,11 +208,6 @@ Partial Public Class Drawing
     Private VScrollBarSmallChangeA As Integer
     Private HScrollBarSmallChangeA As Integer
     Private ScrollBarSmallChangeForceA As Boolean
-    Private NeverDrawA As Boolean
-    Private NeverReDrawA As Boolean
-    Private VariableScrollA As Boolean
-    Private PageScrollWhenLargeChangeA As Boolean
-    Friend ScrollIndexA As ScrollIndex
 
     Friend IsMouseOnScrollbar As Boolean
 
@@ -423,14 +396,6 @@ Partial Public Class Drawing
     ''' Printing.Margins is a class, so this stores the caller's instance. Later edits to that
     ''' instance change the margins drawn.
     ''' </summary>
-    Public Property Margins() As Printing.Margins
-        Get
-            Return Me.MarginsA
-        End Get
-        Set(ByVal vValue As Printing.Margins)
-            Me.MarginsA = vValue
-        End Set
-    End Property
 
     ''' <summary>
     ''' MarginsA must be assigned before the four single-side margin properties are used. They read
@@ -766,7 +731,7 @@ Partial Public Class Drawing
 
 
         Select Case rectStyle.Appearance
-            Case RectangleAppearance.Normal
+            Case GridFrameAppearance.Flat
                 ' Each side is drawn only when its width is positive. So line points left over
                 ' from an earlier call with a zero width are never used.
                 If 0 < rectStyle.TopWidth Then

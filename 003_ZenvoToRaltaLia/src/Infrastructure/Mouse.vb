@@ -589,6 +589,66 @@ ErrorCatch:
 
         End Sub
 
+        ''' <summary>
+        ''' A left press on a resizable border starts the resize; anywhere else it starts a drag
+        ''' selection and focuses the cell under the pointer. A right press opens the context menu.
+        ''' </summary>
+        Friend Sub Ckg_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+
+            If CKG.DrawingA.IsNoCell = True Then
+                Exit Sub
+            End If
+
+            FLGMouseUp = False
+            GetNewData()
+
+            Select Case e.Button
+                Case System.Windows.Forms.MouseButtons.Left
+                    SizeAdjusterA.Start()
+                    If SizeAdjusterA.IsSizeAdjuster = False Then
+                        DragA.Start()
+                        CKG.FocusingA.SetFocusByMouse(RowIndexA, ColIndexA)
+                    End If
+                Case System.Windows.Forms.MouseButtons.Right
+                    If UseContextMenuA Then ShowContextMenu()
+            End Select
+
+        End Sub
+
+        ''' <summary>
+        ''' Builds the context menu from the switched-on commands and the host's ContextMenuItems.
+        ''' Each item's Name picks its action in OnContextMenuStrip_Click.
+        ''' </summary>
+        Private Sub ShowContextMenu()
+            CKG.ContextMenuStrip1.Items.Clear()
+            AddContextMenuItem("Adjust", "列幅の自動調整", My.Resources.Resources.AutoAdjust, CKG.FocusingA.Use_AutoAdjustA)
+            AddContextMenuItem("Cut", "切り取り", My.Resources.Resources.Cut, CKG.FocusingA.UseKey_Ctrl_XA)
+            AddContextMenuItem("Copy", "コピー", My.Resources.Resources.Copy, CKG.FocusingA.UseKey_Ctrl_CA)
+            AddContextMenuItem("Paste", "貼り付け", My.Resources.Resources.Paste, CKG.FocusingA.UseKey_Ctrl_VA)
+            AddContextMenuItem("AddRow", "行の挿入", My.Resources.Resources.AddRow, UseContextAddRowA)
+            AddContextMenuItem("AddCol", "列の挿入", My.Resources.Resources.AddCol, UseContextAddColA)
+            AddContextMenuItem("DelRow", "行の削除", My.Resources.Resources.DelRow, UseContextDelRowA)
+            AddContextMenuItem("DelCol", "列の削除", My.Resources.Resources.DelCol, UseContextDelColA)
+            AddContextMenuItem("Comment", "コメントの編集", My.Resources.Resources.Comment, UseContextAddCommentA)
+            AddContextMenuItem("DelComment", "コメントの削除", My.Resources.Resources.DelComment, UseContextDelCommentA)
+            If ContextMenuItemsA IsNot Nothing Then
+                For Each Item As ContextMenuItem In ContextMenuItemsA
+                    AddContextMenuItem(Item.Name, Item.Text, Item.BitMap, True).ImageTransparentColor = Item.ImageTransparentColor
+                Next
+            End If
+            If CKG.ContextMenuStrip1.Items.Count = 0 Then Exit Sub
+            CKG.ContextMenuStrip1.Show(CKG, PointA)
+            ' The menu takes the pointer, and the move that follows its closing is not a grid move.
+            FlgSafeContextMenuStripErrorA = True
+        End Sub
+
+        Private Function AddContextMenuItem(ByVal name As String, ByVal text As String, ByVal image As Image, ByVal use As Boolean) As System.Windows.Forms.ToolStripMenuItem
+            Dim Item As New System.Windows.Forms.ToolStripMenuItem(text, image, AddressOf CKG.OnContextMenuStrip_Click)
+            Item.Name = name
+            If use Then CKG.ContextMenuStrip1.Items.Add(Item)
+            Return Item
+        End Function
+
         Friend Sub Ckg_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
 
             If CKG.DrawingA.IsNoCell = True Then
@@ -1035,10 +1095,10 @@ ErrorCatch:
                     IsSizeAdjuster = True
                     Select Case CKG.Cursor
                         Case Cursors.HSplit
-                            Split = Infrastructure.HV.Horizontal
+                            Split = HV.Horizontal
                             DAT_ArrayAC = CKG.DrawingA.DAT_ArrayRow
                         Case Cursors.VSplit
-                            Split = Infrastructure.HV.Vertical
+                            Split = HV.Vertical
                             DAT_ArrayAC = CKG.DrawingA.DAT_ArrayCol
                     End Select
 
@@ -1099,11 +1159,11 @@ ErrorCatch:
                     End If
 
                     Select Case Split
-                        Case Infrastructure.HV.Vertical
+                        Case HV.Vertical
                             CKG.LabelTip.Text = "C" + CKGDrawing.DAT_ArrayCol(WCOriginData.ColPos).Index.ToString _
                                                 + " " + CKG.ResMan.GetString("Tip.Width") _
                                                 + " : " + CKGDrawing.DAT_ArrayCol(WCOriginData.ColPos).Size.ToString
-                        Case Infrastructure.HV.Horizontal
+                        Case HV.Horizontal
                             CKG.LabelTip.Text = "R" + CKGDrawing.DAT_ArrayRow(WCOriginData.RowPos).Index.ToString _
                                                 + " " + CKG.ResMan.GetString("Tip.Height") _
                                                 + " : " + CKGDrawing.DAT_ArrayRow(WCOriginData.RowPos).Size.ToString
@@ -1149,7 +1209,7 @@ ErrorCatch:
                     ' Drawiing Pen
 
                     Select Case Split
-                        Case Infrastructure.HV.Vertical
+                        Case HV.Vertical
                             ' X is held within 0 to AreaRect2.Right - 1.
                             If NewMousePointA.X > CKGDrawing.DAT_GridFlameStyle.AreaRect2.Right - 1 Then
                                 NewMousePointA.X = CKGDrawing.DAT_GridFlameStyle.AreaRect2.Right - 1
@@ -1236,7 +1296,7 @@ ErrorCatch:
                                 End If
                             End If
 
-                        Case Infrastructure.HV.Horizontal
+                        Case HV.Horizontal
                             ' Y is held within 0 to AreaRect2.Height - 1. The rest mirrors the
                             ' column branch, using Row heights and Y.
                             If NewMousePointA.Y > CKGDrawing.DAT_GridFlameStyle.AreaRect2.Height - 1 Then
@@ -1319,11 +1379,11 @@ ErrorCatch:
                         PenA = New Pen(LineColorA, LineWidthA)
                         PenA.DashStyle = LineDashStyleA
                         Select Case Split
-                            Case Infrastructure.HV.Vertical
+                            Case HV.Vertical
                                 GraphicA.DrawLine(PenA, CInt(NewMousePointA.X), CKG.DrawingA.DAT_GridFlameStyle.AreaRect.Top, CInt(NewMousePointA.X), CKG.DrawingA.DAT_GridFlameStyle.AreaRect.Bottom)
                                 GraphicA.DrawLine(PenA, CInt(WCOriginData.MousePoint.X), CKG.DrawingA.DAT_GridFlameStyle.AreaRect.Top, CInt(WCOriginData.MousePoint.X), CKG.DrawingA.DAT_GridFlameStyle.AreaRect.Bottom)
 
-                            Case Infrastructure.HV.Horizontal
+                            Case HV.Horizontal
                                 GraphicA.DrawLine(PenA, CKG.DrawingA.DAT_GridFlameStyle.AreaRect.Left, CInt(NewMousePointA.Y), CKG.DrawingA.DAT_GridFlameStyle.AreaRect.Right, CInt(NewMousePointA.Y))
                                 GraphicA.DrawLine(PenA, CKG.DrawingA.DAT_GridFlameStyle.AreaRect.Left, CInt(WCOriginData.MousePoint.Y), CKG.DrawingA.DAT_GridFlameStyle.AreaRect.Right, CInt(WCOriginData.MousePoint.Y))
                         End Select

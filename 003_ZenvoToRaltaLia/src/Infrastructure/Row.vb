@@ -162,7 +162,7 @@ Namespace Infrastructure
                 ' Both also counts as resizable, so a row set to Both elsewhere reads back as
                 ' True.
                 Select Case CKG.DicResizing.GetValue(Row1, -1, CellKind.Row)
-                    Case ResizingTypes.Both, ResizingTypes.Row
+                    Case ResizingMethods.Both, ResizingMethods.Rows
                         Return True
                     Case Else
                         Return False
@@ -173,11 +173,11 @@ Namespace Infrastructure
                 ' leaves Row. Setting False clears the entry to None, whatever it held before.
                 If Value Then
                     For LoopR = Row1 To Row2
-                        CKG.DicResizing.Edit(LoopR, -1, CellKind.Row, ResizingTypes.Row)
+                        CKG.DicResizing.Edit(LoopR, -1, CellKind.Row, ResizingMethods.Rows)
                     Next
                 Else
                     For LoopR = Row1 To Row2
-                        CKG.DicResizing.Edit(LoopR, -1, CellKind.Row, ResizingTypes.None)
+                        CKG.DicResizing.Edit(LoopR, -1, CellKind.Row, ResizingMethods.None)
                     Next
                 End If
             End Set
@@ -462,7 +462,7 @@ Namespace Infrastructure
                 ' Both reads as True here as well. For columns the matching single value is
                 ' Column, not Row.
                 Select Case CKG.DicResizing.GetValue(-1, Col1, CellKind.Column)
-                    Case ResizingTypes.Both, ResizingTypes.Column
+                    Case ResizingMethods.Both, ResizingMethods.Columns
                         Return True
                     Case Else
                         Return False
@@ -473,11 +473,11 @@ Namespace Infrastructure
                 ' a stored Both.
                 If Value Then
                     For LoopC = Col1 To Col2
-                        CKG.DicResizing.Edit(-1, LoopC, CellKind.Column, ResizingTypes.Column)
+                        CKG.DicResizing.Edit(-1, LoopC, CellKind.Column, ResizingMethods.Columns)
                     Next
                 Else
                     For LoopC = Col1 To Col2
-                        CKG.DicResizing.Edit(-1, LoopC, CellKind.Column, ResizingTypes.None)
+                        CKG.DicResizing.Edit(-1, LoopC, CellKind.Column, ResizingMethods.None)
                     Next
                 End If
             End Set

@@ -676,7 +676,7 @@ Namespace Infrastructure
        memIconRC(1) = LastSorts(0).Key
        memIconA = CKG.ValuesA.Icon(0, LastSorts(0).Key)
        memIconSizeA = CKG.Cell(0, LastSorts(0).Key).IconSize
-       CKG.DicIconSize.Edit(0, LastSorts(0).Key, CellKind.Cell, IconSizes.Key)
+       CKG.DicIconSize.Edit(0, LastSorts(0).Key, CellKind.Cell, IconSizes.FixOriginSize)
        If LastSorts(0).SortOrder = SortOrder.Ascending Then
         CKG.ValuesA.Icon(0, LastSorts(0).Key) = My.Resources.Resources.ARWUP
        Else
@@ -741,7 +741,7 @@ Namespace Infrastructure
        Else
         CKG.ValuesA.Icon(LastSorts(0).Key, 0) = My.Resources.Resources.ARWR
        End If
-       CKG.DicIconSize.Edit(LastSorts(0).Key, 0, CellKind.Cell, IconSizes.Key)
+       CKG.DicIconSize.Edit(LastSorts(0).Key, 0, CellKind.Cell, IconSizes.FixOriginSize)
 
        Me.Sort(LastSorts(0).Key, LastSorts(0).SortOrder, SortTypeByMouseA _
            , LastSorts(1).Key, LastSorts(1).SortOrder, SortTypeByMouseA _
