@@ -1,4 +1,5 @@
 Imports ZenvoTo.RaltaLia
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
 ''' A shown form holding one grid, as the sample forms hold theirs, and its picture.

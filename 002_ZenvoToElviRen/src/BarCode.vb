@@ -3827,7 +3827,7 @@ Public Class BarCode
                 Throw New ArgumentException("Invalid height.")
             End If
             ' The check is made on the expanded 12-digit form.
-            If CheckSumA AndAlso Not VerifiM10W3(UPCEtoUPCA(ValueA)) Then
+            If CheckSumA AndAlso UPCEtoUPCA(ValueA) < 0 Then
                 Throw New ArgumentException("Invalid check digit.")
             End If
 
@@ -3994,7 +3994,7 @@ Public Class BarCode
             Dim ans As String = Nothing
             Select Case CStr(Number)
                 Case "0"
-                    ans = "000000"
+                    ans = "000111"
                 Case "1"
                     ans = "001011"
                 Case "2"
