@@ -40,7 +40,7 @@ Public Class sample01
             .Grid.BackColor = Color.White
             ' A missing image file makes the Bitmap constructor throw, ending Load before the grid
             ' is sized.
-            .Grid.WallPaper = New Bitmap(My.Application.Info.DirectoryPath & "\B.jpg")
+            .Grid.WallPaper = New Bitmap(My.Application.Info.DirectoryPath & "/B.jpg")
 
             ' The designer leaves a 3x3 grid, so it is enlarged before the cells at row 8 are
             ' addressed.
@@ -51,15 +51,15 @@ Public Class sample01
 
             .Cell(1, 1).MergeDown = 2
             .Cell(1, 1).MergeRight = 1
-            .Cell(1, 1).WallPaper = New Bitmap(My.Application.Info.DirectoryPath & "\RaltaLiaLogo.bmp")
-            .Cell(1, 1).WallPaperPosition = ZenvoTo.RaltaLia.WallPaperPositions.Horizontally
+            .Cell(1, 1).WallPaper = New Bitmap(My.Application.Info.DirectoryPath & "/RaltaLiaLogo.bmp")
+            .Cell(1, 1).WallPaperPosition = ZenvoTo.RaltaLia.WallPaperPositions.Stretch
 
             .Cell(8, 2).MergeDown = 2
             .Cell(8, 2).MergeRight = 5
             .Cell(8, 2).BackColor = Color.AliceBlue
 
             .Cell(8, 2).Value = "RaltaLia コントロール へ ようこそ。"
-            .Cell(8, 2).TextStyle.Alignment = ZenvoTo.RaltaLia.StringAlignmentHV.Center
+            .Cell(8, 2).TextStyle.Alignment = ZenvoTo.RaltaLia.StringAlignmentHV.CenterCenter
             .Cell(8, 2).TextStyle.FontSize = 14
             .Cell(8, 2).TextStyle.FontName = "Times New Roman"
 

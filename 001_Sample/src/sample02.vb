@@ -55,9 +55,9 @@ Public Class sample02
             ' Keeps the header row fixed; Row(0) below styles only that header.
             .FixedRows = 1
 
-            .Focusing.FocusingMethod = ZenvoTo.RaltaLia.FocusingMethods.SelectRow
+            .Focusing.FocusingMethod = ZenvoTo.RaltaLia.FocusingMethods.ByRow
 
-            .Row(0).TextStyle.Alignment = ZenvoTo.RaltaLia.StringAlignmentHV.Center
+            .Row(0).TextStyle.Alignment = ZenvoTo.RaltaLia.StringAlignmentHV.CenterCenter
 
             .Col(1).Width = 160
             .Col(2).Width = 380

@@ -85,11 +85,11 @@ Public Class sample06
             .Col(0).TextStyle.FormatString = ""
             .Row(0, 1).AllFrameStyle.Width = 0
             .Row(1).BottomFrameStyle.Width = 1
-            .Row(2, 3).TextStyle.Alignment = StringAlignmentHV.LeftCenter
+            .Row(2, 3).TextStyle.Alignment = StringAlignmentHV.NearCenter
             .Row(2, 3).BackColor = Color.AliceBlue
             ' Column 0 plus 9 merged columns makes the title span all 10 columns.
             .Cell(0, 0).MergeRight = 9
-            .Cell(0, 0).TextStyle.Alignment = StringAlignmentHV.LeftCenter
+            .Cell(0, 0).TextStyle.Alignment = StringAlignmentHV.NearCenter
             .Cell(0, 0).TextStyle.FontSize = 16.0F
             .Cell(0, 0).TextStyle.FontStyle = FontStyle.Underline
             ' This merge stops at column 8 so that cell (1, 9) stays free as the pink legend

@@ -91,27 +91,27 @@ Public Class sample08
             .FixedRows = 1
             .DefaultCell.Height = 40
             .Cols = 6
-            .Col(0).TextStyle.Alignment = StringAlignmentHV.MiddleCenter
+            .Col(0).TextStyle.Alignment = StringAlignmentHV.CenterCenter
             .Col(1).Width = 145
             .Col(3).Width = 100
             .Col(4).Width = 100
             .Col(5).Width = 100
 
-            .Row(0).CellType = CellTypes.StringCell
+            .Row(0).CellType = CellTypes.TextBox
             .Values.ValueString(0, 0) = "年"
             .Values.ValueString(0, 1) = "全国市街地価格指数平均"
             '指数のスタイルを設定
-            .Col(1).CellType = CellTypes.FloatCell
-            .Col(1).TextStyle.Alignment = StringAlignmentHV.MiddleCenter
+            .Col(1).CellType = CellTypes.ProgressBar
+            .Col(1).TextStyle.Alignment = StringAlignmentHV.CenterCenter
             .Col(1).TextStyle.FormatString = "#.0"
-            .Col(2).CellType = CellTypes.TextBoxCell
+            .Col(2).CellType = CellTypes.TextBox
             .Col(3).CellType = CellTypes.Dropdown
             .Col(4).CellType = CellTypes.DropDownList
-            .Col(5).CellType = CellTypes.IconCell
+            .Col(5).CellType = CellTypes.TextBox
 
             '他の欄名入力
-            .Row(0).CellType = CellTypes.StringCell
-            .Row(0).TextStyle.Alignment = StringAlignmentHV.MiddleRight
+            .Row(0).CellType = CellTypes.TextBox
+            .Row(0).TextStyle.Alignment = StringAlignmentHV.FarCenter
             .Values.ValueString(0, 2) = "購入"
             .Values.ValueString(0, 3) = "感想1"
             .Values.ValueString(0, 4) = "感想2"

@@ -155,14 +155,14 @@ Public Class sample09
             '
             '文字整列の設定
             '
-            .Row(2).TextStyle.Alignment = StringAlignmentHV.Center
-            .Col(0).TextStyle.Alignment = StringAlignmentHV.Center
-            .Col(2).TextStyle.Alignment = StringAlignmentHV.Center
-            .Col(4).TextStyle.Alignment = StringAlignmentHV.Center
+            .Row(2).TextStyle.Alignment = StringAlignmentHV.CenterCenter
+            .Col(0).TextStyle.Alignment = StringAlignmentHV.CenterCenter
+            .Col(2).TextStyle.Alignment = StringAlignmentHV.CenterCenter
+            .Col(4).TextStyle.Alignment = StringAlignmentHV.CenterCenter
 
-            .Col(1).TextStyle.Alignment = StringAlignmentHV.Far
-            .Col(3).TextStyle.Alignment = StringAlignmentHV.Far
-            .Col(5).TextStyle.Alignment = StringAlignmentHV.Far
+            .Col(1).TextStyle.Alignment = StringAlignmentHV.FarCenter
+            .Col(3).TextStyle.Alignment = StringAlignmentHV.FarCenter
+            .Col(5).TextStyle.Alignment = StringAlignmentHV.FarCenter
 
             '
             'セルの大きさの設定
@@ -181,7 +181,7 @@ Public Class sample09
             'タイトルの設定
             '
             .Cell(0, 0).MergeRight = 5
-            .Cell(0, 0).TextStyle.Alignment = StringAlignmentHV.Center
+            .Cell(0, 0).TextStyle.Alignment = StringAlignmentHV.CenterCenter
             .Cell(0, 0).TextStyle.FontSize = 16
             .Cell(0, 0).TextStyle.FontStyle = Drawing.FontStyle.Underline
 
@@ -310,7 +310,7 @@ Public Class sample09
             '
             Dim bitmap As System.Drawing.Bitmap
             bitmap = New System.Drawing.Bitmap( _
-              My.Application.Info.DirectoryPath + "\GSOZAI0726.jpg")
+              My.Application.Info.DirectoryPath + "/GSOZAI0726.jpg")
 
             ' One bitmap is shared by the odd cells of row 7. The three cells differ only in
             ' placement (Center, Stretch, Tile), which shows the options side by side next to the

@@ -52,7 +52,7 @@ Public Class sample11
             .Cols = 10
             .FixedRows = 1
             .FixedCols = 1
-            .Sorting.SortByMouse = SortByMouseMethods.FixedRowAndCol
+            .Sorting.SortByMouse = SortByMouseMethods.Both
             .User.UseKey_Ctrl_C = False
             For i As Integer = 1 To 99
                 ' Integer division repeats values so sorting has ties to order. For example, i = 7

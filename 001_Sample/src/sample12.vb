@@ -79,16 +79,16 @@ Public Class sample12
 
         'RaltaLia1 のグリッドの初期化
         With RaltaLia1
-            .DefaultCell.Appearance = CellFrameAppearance.Float
+            .DefaultCell.Appearance = CellFrameAppearance.Rise
             .Cols = 5
             .Rows = 2
             .FixedRows = 2
 
             .Col(1, 2).Width = 125                          '固定幅は、アラインメントの設定結果を
             .Col(4).TextStyle.FormatString = "0.00"         '印刷に反映できない。こちらが推奨。
-            .DefaultCell.TextStyle.Alignment = StringAlignmentHV.BottomRight
-            .Col(3, 4).TextStyle.Alignment = StringAlignmentHV.MiddleRight
-            .Row(0, 1).TextStyle.Alignment = StringAlignmentHV.MiddleCenter
+            .DefaultCell.TextStyle.Alignment = StringAlignmentHV.FarFar
+            .Col(3, 4).TextStyle.Alignment = StringAlignmentHV.FarCenter
+            .Row(0, 1).TextStyle.Alignment = StringAlignmentHV.CenterCenter
             .Col(0, 2).Width = 110
             ' Spans the title across all five columns (0 to 4).
             .Cell(0, 0).MergeRight = 4

@@ -53,7 +53,7 @@ Public Class sample13
         With RaltaLia1
             .DefaultCell.BackColor = Color.Lavender
             ' Each barcode image is scaled to fit its cell.
-            .DefaultCell.WallPaperPosition = WallPaperPositions.ZoomToFit
+            .DefaultCell.WallPaperPosition = WallPaperPositions.CenterAdjust
 
             .Rows = 8
             .Cols = 2

@@ -57,34 +57,34 @@ Public Class sample14
             '文字を中心に表示して、場合によっては、折り返す。
             '
             .Values.ValueString(0, 0) = "文字を中心に表示します。折り返します。"
-            .Cell(0, 0).TextStyle.Alignment = StringAlignmentHV.Center
+            .Cell(0, 0).TextStyle.Alignment = StringAlignmentHV.CenterCenter
             '
             '文字を左中央に表示して、場合によっては、折り返す。
             '
             .Values.ValueString(0, 1) = "文字を左中央に表示します。折り返します。"
-            .Cell(0, 1).TextStyle.Alignment = StringAlignmentHV.Near
+            .Cell(0, 1).TextStyle.Alignment = StringAlignmentHV.NearCenter
             '
             '文字を上中央に表示して、場合によっては、折り返す。
             '
             .Values.ValueString(0, 2) = "文字を上中央に表示します。折り返します。"
-            .Cell(0, 2).TextStyle.Alignment = StringAlignmentHV.TopOrLeft
+            .Cell(0, 2).TextStyle.Alignment = StringAlignmentHV.CenterNear
             '
             '文字を中央に表示するが折り返さない。
             '
             .Values.ValueString(1, 0) = "折り返しません。文字を中心に表示します。"
-            .Cell(1, 0).TextStyle.Alignment = StringAlignmentHV.Center
+            .Cell(1, 0).TextStyle.Alignment = StringAlignmentHV.CenterCenter
             .Cell(1, 0).TextStyle.StringFormatFlags = StringFormatFlags.NoWrap
             '
             '文字を中央のやや左に表示するが折り返さない。
             '
             .Values.ValueString(1, 1) = "折り返しません。文字を左中央に表示します。"
-            .Cell(1, 1).TextStyle.Alignment = StringAlignmentHV.Near
+            .Cell(1, 1).TextStyle.Alignment = StringAlignmentHV.NearCenter
             .Cell(1, 1).TextStyle.StringFormatFlags = StringFormatFlags.NoWrap
             '
             '文字を上のやや右に表示するが折り返さない。
             '
             .Values.ValueString(1, 2) = "折り返しません。文字を上中央に表示します。"
-            .Cell(1, 2).TextStyle.Alignment = StringAlignmentHV.TopOrLeft
+            .Cell(1, 2).TextStyle.Alignment = StringAlignmentHV.CenterNear
             .Cell(1, 2).TextStyle.StringFormatFlags = StringFormatFlags.NoWrap
             '
             '文字をトリムしてその場合に省略記号を示す。
@@ -97,7 +97,7 @@ Public Class sample14
                 "折り返します。文字を左上に表示します。" & _
                 "トリムされた文字に省略記号を入れます。" & _
                 "折り返します。文字を左上に表示します。"
-            .Cell(2, 0).TextStyle.Alignment = StringAlignmentHV.Near
+            .Cell(2, 0).TextStyle.Alignment = StringAlignmentHV.NearCenter
             ' This text is long enough to overflow a 180 x 60 cell, so the trailing ellipsis
             ' shows. The cell still wraps because NoWrap is not set.
             .Cell(2, 0).TextStyle.StringTrimming = StringTrimming.EllipsisCharacter
@@ -108,7 +108,7 @@ Public Class sample14
                 "折り返しません。文字を左上に表示します。" & _
                 "トリムされた文字に省略記号を入れます。" & _
                 "折り返しません。文字を中心に表示します。"
-            .Cell(2, 1).TextStyle.Alignment = StringAlignmentHV.Near
+            .Cell(2, 1).TextStyle.Alignment = StringAlignmentHV.NearCenter
             .Cell(2, 1).TextStyle.StringFormatFlags = StringFormatFlags.NoWrap
             .Cell(2, 1).TextStyle.StringTrimming = StringTrimming.EllipsisCharacter
             '

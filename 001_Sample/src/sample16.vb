@@ -34,7 +34,7 @@ Public Class sample16
             .Grid.BackColor = System.Drawing.Color.White
             ' The picture file must be in the application folder; if it is missing, New Bitmap
             ' throws and the rest of the grid setup is skipped.
-            .Grid.WallPaper = New Bitmap(My.Application.Info.DirectoryPath & "\B.jpg")
+            .Grid.WallPaper = New Bitmap(My.Application.Info.DirectoryPath & "/B.jpg")
 
             .Rows = 40
             .Cols = 20
@@ -43,14 +43,14 @@ Public Class sample16
 
             .Cell(1, 1).MergeDown = 2
             .Cell(1, 1).MergeRight = 1
-            .Cell(1, 1).WallPaper = New Bitmap(My.Application.Info.DirectoryPath & "\RaltaLiaLogo.bmp")
-            .Cell(1, 1).WallPaperPosition = WallPaperPositions.Shrink
+            .Cell(1, 1).WallPaper = New Bitmap(My.Application.Info.DirectoryPath & "/RaltaLiaLogo.bmp")
+            .Cell(1, 1).WallPaperPosition = WallPaperPositions.CenterAdjust
 
             .Cell(8, 1).MergeDown = 2
             .Cell(8, 1).MergeRight = 7
             .Cell(8, 1).BackColor = System.Drawing.Color.LightYellow
             .Cell(8, 1).Value = "デスクトップへ JPEG 画像として書き出します。"
-            .Cell(8, 1).TextStyle.Alignment = StringAlignmentHV.MiddleCenter
+            .Cell(8, 1).TextStyle.Alignment = StringAlignmentHV.CenterCenter
             .Cell(8, 1).TextStyle.FontSize = 14
             .Cell(8, 1).TextStyle.FontName = "Times New Roman"
             .Draw()
@@ -68,7 +68,7 @@ Public Class sample16
             Dim oG As Graphics = Graphics.FromImage(oBmp)
             .Printing.DrawForGraphics(oG)
             .Grid.AllFrameStyle.Width = 1
-            oBmp.Save(My.Computer.FileSystem.SpecialDirectories.Desktop & "\RaltaLiaSample.jpg", ImageFormat.Jpeg)
+            oBmp.Save(My.Computer.FileSystem.SpecialDirectories.Desktop & "/RaltaLiaSample.jpg", ImageFormat.Jpeg)
             oG.Dispose()
         End With
     End Sub
