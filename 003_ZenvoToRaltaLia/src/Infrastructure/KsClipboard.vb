@@ -167,75 +167,16 @@ Public Class KsClipboard
 
 	Private CKG As RaltaLia
 
-	Private Declare Function GetClipboardSequenceNumber Lib "user32" () As Integer
-
-	Private Declare Function GetClipboardOwner Lib "user32" () As Integer
-
-	Private Const CF_TEXT As Integer = 1
-	Private Const GMEM_MOVEABLE As Integer = 2
-
-	Private Declare Function OpenClipboard Lib "user32" (ByVal hwnd As Integer) As Integer
-
-	Private Declare Function CloseClipboard Lib "user32" () As Integer
-
-	Private Declare Function SetClipboardData Lib "user32" (ByVal wFormat As Integer, ByVal hMem As Integer) As Integer
-
-	Private Declare Function GetClipboardData Lib "user32" (ByVal wFormat As Integer) As Integer
-
-	Private Declare Function EmptyClipboard Lib "user32" () As Integer
-
-	Private Declare Function GlobalAlloc Lib "kernel32" (ByVal wFlags As Integer, ByVal dwBytes As Integer) As Integer
-
-	Private Declare Function GlobalLock Lib "kernel32" (ByVal hMem As Integer) As Integer
-	Private Declare Function GlobalUnlock Lib "kernel32" (ByVal hMem As Integer) As Integer
-
-	Private Declare Function GlobalSize Lib "kernel32" (ByVal hMem As Integer) As Integer
-
-	Private Declare Function GlobalFree Lib "kernel32" (ByVal hMem As Integer) As Integer
-
-	Private Declare Sub MoveMemory Lib "kernel32" Alias "RtlMoveMemory" (ByVal Destination As Integer, ByVal Source As Integer, ByVal Length As Integer)
-
-	Private Function VarPtr(ByVal obj As Object) As Integer
-		Dim GC As System.Runtime.InteropServices.GCHandle
-		GC = System.Runtime.InteropServices.GCHandle.Alloc(obj, System.Runtime.InteropServices.GCHandleType.Pinned)
-		VarPtr = GC.AddrOfPinnedObject.ToInt32
-		GC.Free()
-	End Function
-
-	Private Function OwnerHandle() As Integer
-		Try
-			OwnerHandle = GetClipboardOwner
-		Catch e As Exception
-			' Any failure of the call is reported as 0.
-			OwnerHandle = 0
-		End Try
+	' Stands for the system's clipboard sequence number: a number taken from the clipboard's text,
+	' so it changes whenever other text is put there, by this or any other program. It is kept
+	' positive, as FromKsgClip reads it back from the file unsigned.
+	Private Function GetClipboardSequenceNumber() As Integer
+		GetClipboardSequenceNumber = System.Windows.Forms.Clipboard.GetText.GetHashCode And &H7FFFFFFF
 	End Function
 
 	Private Function SetText(ByVal strValue As String) As Integer
-		Dim hMem As Integer
-		Dim lLen As Integer
-		Dim lpMem As Integer
-		Dim arData() As Byte
-
-		arData = CKG.ZenneRen.ToBytes(strValue)
 		Try
-			OpenClipboard(0)
-			EmptyClipboard()
-
-			' One byte is added to the byte count so the block can carry a terminating zero for
-			' CF_TEXT.
-			lLen = arData.Length + 1
-			hMem = GlobalAlloc(GMEM_MOVEABLE, lLen)
-			lpMem = GlobalLock(hMem)
-			MoveMemory(lpMem, VarPtr(arData), lLen)
-
-			GlobalUnlock(hMem)
-
-			SetClipboardData(CF_TEXT, hMem)
-
-			GlobalFree(hMem)
-
-			CloseClipboard()
+			System.Windows.Forms.Clipboard.SetText(strValue)
 
 			' The sequence number after this write identifies our copy; ToKsgClip stores it in the
 			' file and the registry. -1 means the write failed.
@@ -246,59 +187,16 @@ Public Class KsClipboard
 	End Function
 
 	Friend Sub Clear()
-		OpenClipboard(0)
-		EmptyClipboard()
-		CloseClipboard()
+		System.Windows.Forms.Clipboard.Clear()
 		ClearKsgClip()
 	End Sub
 
 	Friend Function ContainsText() As Boolean
-		Dim lHwnd As Integer
-
-		OpenClipboard(0)
-		' A non-zero handle means CF_TEXT data is present.
-		lHwnd = GetClipboardData(CF_TEXT)
-		CloseClipboard()
-		ContainsText = lHwnd <> 0
+		ContainsText = System.Windows.Forms.Clipboard.ContainsText
 	End Function
 
 	Private Function GetText() As String
-		Dim hMem As Integer, lpMem As Integer
-		Dim Data() As Byte
-		Dim Ret As Integer
-		Dim lLen As Integer, lIdxNull As Integer
-		Dim TargetBYTE As Byte = 0
-
-		Data = Nothing
-
-		OpenClipboard(0)
-		hMem = GetClipboardData(CF_TEXT)
-		If hMem Then
-			lLen = GlobalSize(hMem)
-			lpMem = GlobalLock(hMem)
-			' The array holds one byte more than is copied, so its last byte stays zero and
-			' IndexOf always finds a terminator once a handle was read.
-			ReDim Data(0 To lLen)
-			MoveMemory(VarPtr(Data), lpMem, lLen)
-			GlobalUnlock(hMem)
-		End If
-		CloseClipboard()
-
-		If Data Is Nothing Then
-			lIdxNull = -1
-		Else
-			lIdxNull = Array.IndexOf(Data, TargetBYTE)
-		End If
-
-		' An index of 0 (an empty string) or -1 (nothing read) both give "".
-		If lIdxNull > 0 Then
-			ReDim Preserve Data(0 To lIdxNull - 1)
-			GetText = CKG.ZenneRen.FromBytes(Data)
-
-		Else
-			GetText = ""
-		End If
-
+		GetText = System.Windows.Forms.Clipboard.GetText
 	End Function
 
 	''' <summary>
@@ -704,8 +602,8 @@ Public Class KsClipboard
 						RegRaltaLia.GetValue(MyClipFile)
 		Dim MyClipTime As DateTime = _
 						DateTime.FromBinary(RegRaltaLia.GetValue("Seq"))
-		' Any clipboard write since the copy, by any program, changes the system sequence number,
-		' so the saved formatting no longer matches the clipboard text and is thrown away.
+		' Any other text put on the clipboard since the copy, by any program, changes the sequence
+		' number, so the saved formatting no longer matches the clipboard text and is thrown away.
 		If GetClipboardSequenceNumber <> MyClipSeq Then
 			ClearKsgClip()
 			Exit Sub
