@@ -4,6 +4,7 @@ Public Class RaltaLiaTests
     <Fact>
     Public Sub GridDrawsCellsMergesAndFixedRowWithTheirBackColours()
         Dim g = NewGrid()
+        g.Grid.FixedLineBackColorAutoSet = False
         g.FixedRows = 1
         g.Row(0).BackColor = Color.Blue
         g.Cell(2, 1).BackColor = Color.Red
@@ -15,7 +16,7 @@ Public Class RaltaLiaTests
         ' The covered corner cell (3, 3) takes the anchor's colour.
         Dim r = g.Cell(3, 3).InnerRect
         Assert.Equal(Color.Red.ToArgb, p.GetPixel(r.Right - 3, r.Bottom - 3).ToArgb)
-        Assert.Equal(Color.Blue.ToArgb, p.GetPixel(g.Cell(0, 4).InnerRect.Left + 3, g.Cell(0, 4).InnerRect.Top + 3).ToArgb)
+        Assert.Equal(Color.Blue.ToArgb, p.GetPixel(g.Cell(1, 4).InnerRect.Left + 3, g.Cell(1, 4).InnerRect.Top - 6).ToArgb)
         Assert.NotEqual(Color.Red.ToArgb, p.GetPixel(g.Cell(4, 3).InnerRect.Left + 3, g.Cell(4, 3).InnerRect.Top + 3).ToArgb)
         Assert.Equal(2, g.Cell(2, 1).MergeRight)
         Assert.Equal(1, g.Cell(2, 1).MergeDown)

@@ -81,7 +81,8 @@ Public Class sample12
         With RaltaLia1
             .DefaultCell.Appearance = CellFrameAppearance.Rise
             .Cols = 5
-            .Rows = 2
+            ' The two header rows and the empty row that the loop below fills first.
+            .Rows = 3
             .FixedRows = 2
 
             .Col(1, 2).Width = 125                          '固定幅は、アラインメントの設定結果を
