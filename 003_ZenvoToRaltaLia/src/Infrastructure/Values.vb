@@ -523,10 +523,10 @@ Namespace Infrastructure
          For LoopR = row1 To row2
             For LoopC = col1 To col2
                tmpStr = CKfgDicValue.GetValue(LoopR, LoopC)
-               ' A cell is rejected with Err056 when the separator or vbCrLf appears in it past
-               ' the first character. Such text would split into extra cells or rows on import.
-               If tmpStr.IndexOf(separator) > 0 OrElse _
-                  tmpStr.IndexOf(vbCrLf) > 0 Then
+               ' A cell is rejected with Err056 when the separator or vbCrLf appears anywhere in
+               ' it. Such text would split into extra cells or rows on import.
+               If tmpStr.IndexOf(separator) >= 0 OrElse _
+                  tmpStr.IndexOf(vbCrLf) >= 0 Then
                   Throw New InvalidAccessException(CKG.ResMan.GetString("Err056"))
                End If
                ' The first column of the range gets no leading separator. Every later column is
