@@ -196,7 +196,7 @@ Partial Public Class RaltaLia
                             Col(FocusingA.IndexForPos.Col1).Add(FocusingA.IndexForPos.Col2 - FocusingA.IndexForPos.Col1 + 1)
                             DrawingA.Draw()
                         Case "DelRow"
-                            Dim IsRowEnd As Boolean = FocusingA.IndexForPos.Row2 = DicGrid.Cols - 1
+                            Dim IsRowEnd As Boolean = FocusingA.IndexForPos.Row2 = DicGrid.Rows - 1
                             FocusingA.HideEditer(True)
                             Row(FocusingA.IndexForPos.Row1, FocusingA.IndexForPos.Row2).Remove()
                             If IsRowEnd Then FocusingA.SetNoFocus()

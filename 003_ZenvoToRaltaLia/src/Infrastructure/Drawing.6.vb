@@ -569,7 +569,7 @@ ExitDoPan:
                         Case HV.Vertical
                             Select Case e.Type
                                 Case ScrollEventType.LargeDecrement
-                                    RowOrColIndexA = PreviewLargeDecrementRow(CKG.DicGrid.TopRow)
+                                    RowOrColIndexA = ScrollIndexA.RowLineNumber(PreviewLargeDecrementRow(CKG.DicGrid.TopRow))
                                 Case ScrollEventType.LargeIncrement
                                     RowOrColIndexA = ScrollIndexA.RowLineNumber(CKG.DicGrid.TopRow) + CKG.SeenRowLines - 2
                             End Select

@@ -16,8 +16,8 @@ Namespace Infrastructure
         ''' </summary>
         Private IsNowKeyDown As Boolean        '<キーを押した>の処理が実行している時はTrue
         ''' <summary>
-        ''' Set by Enter while it moves the focus. The next ShowEditer only clears it and does
-        ''' nothing, so the move itself opens no editor. KeyDown clears it again after the move.
+        ''' Set by Enter when it moves the focus. The KeyPress of the same Enter then reaches
+        ''' ShowEditer, which only clears it and does nothing, so the cell moved to opens no editor.
         ''' </summary>
         Private IsKillKeyPress As Boolean   '<キーを押した>の後KeyPress()で何もしないようにするフラグ
         ''' <summary>
@@ -3936,8 +3936,8 @@ Namespace Infrastructure
             Else
                 Select Case e.KeyCode
                     ' Enter moves the focus in the MovingDirectionOfFocus direction.
-                    ' IsKillKeyPress stops any editor opening during the move and is cleared
-                    ' afterwards. Any other direction value makes Enter do nothing here.
+                    ' IsKillKeyPress stops the KeyPress of this Enter from opening an editor
+                    ' there. Any other direction value makes Enter do nothing here.
                     Case Keys.Return
                         '入力状態を解除
                         Select Case MovingDirectionOfFocusA
@@ -3948,7 +3948,6 @@ Namespace Infrastructure
                                 IsKillKeyPress = True
                                 MoveCell(Keys.Down)
                         End Select
-                        IsKillKeyPress = False
 
 
                     ' Escape cancels a pending cut or copy and discards an open edit.

@@ -591,7 +591,8 @@ ErrorCatch:
 
         ''' <summary>
         ''' A left press on a resizable border starts the resize; anywhere else it starts a drag
-        ''' selection and focuses the cell under the pointer. A right press opens the context menu.
+        ''' selection and focuses the cell under the pointer. A right press opens the context menu,
+        ''' whose commands act on the focused cells, so only while a cell is focused.
         ''' </summary>
         Friend Sub Ckg_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
 
@@ -610,7 +611,7 @@ ErrorCatch:
                         CKG.FocusingA.SetFocusByMouse(RowIndexA, ColIndexA)
                     End If
                 Case System.Windows.Forms.MouseButtons.Right
-                    If UseContextMenuA Then ShowContextMenu()
+                    If UseContextMenuA AndAlso CKG.FocusingA.IsFocused Then ShowContextMenu()
             End Select
 
         End Sub
@@ -1096,10 +1097,10 @@ ErrorCatch:
                     Select Case CKG.Cursor
                         Case Cursors.HSplit
                             Split = HV.Horizontal
-                            DAT_ArrayAC = CKG.DrawingA.DAT_ArrayRow
+                            DAT_ArrayAC = CType(CKG.DrawingA.DAT_ArrayRow.Clone, Drawing.RCDat())
                         Case Cursors.VSplit
                             Split = HV.Vertical
-                            DAT_ArrayAC = CKG.DrawingA.DAT_ArrayCol
+                            DAT_ArrayAC = CType(CKG.DrawingA.DAT_ArrayCol.Clone, Drawing.RCDat())
                     End Select
 
                     WCOriginData.OnFlameLine = CMouse.OnFlameLineA
