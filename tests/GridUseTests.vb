@@ -290,6 +290,12 @@ Public Class GridUseTests
         Mouse(g, "OnMouseMove", Mid(g, 2, 3))
         Assert.True(g.CellToolTip.LabelTip.Visible)
         Assert.Equal("2_3", g.CellToolTip.Text)
+        ' A click on the tooltip hides it and is passed on to the host.
+        Dim clicked As Boolean
+        AddHandler g.CellToolTip_Click, Sub(s, e) clicked = True
+        Raise(g.CellToolTip.LabelTip, "OnClick", EventArgs.Empty)
+        Assert.True(clicked)
+        Assert.False(g.CellToolTip.LabelTip.Visible)
         Forms.sample04.Close()
     End Sub
 End Class

@@ -108,25 +108,24 @@ Partial Public Class RaltaLia
 #Region "イベント伝達：CellToolTip()"
 
     ''' <summary>
-    ''' These handlers have no Handles clause, so they run only if they are attached with
-    ''' AddHandler.
+    ''' The shared tooltip label's events, passed on to the host.
     ''' </summary>
-    Private Sub OnCellToolTip_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OnCellToolTip_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles LabelToolTip.Click
         ' The tooltip is hidden before the host hears the click, so the host sees it already
         ' closed.
         CellToolTipA.Hide()
         RaiseEvent CellToolTip_Click(sender, e)
     End Sub
 
-    Private Sub OnCellToolTip_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OnCellToolTip_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles LabelToolTip.GotFocus
         RaiseEvent CellToolTip_GotFocus(sender, e)
     End Sub
 
-    Private Sub OnCellToolTip_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OnCellToolTip_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles LabelToolTip.LostFocus
         RaiseEvent CellToolTip_LostFocus(sender, e)
     End Sub
 
-    Private Sub OnCellToolTip_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OnCellToolTip_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles LabelToolTip.VisibleChanged
         ' The tooltip's own state is updated before the host is notified.
         CellToolTipA.CellToolTip_VisibleChanged()
         RaiseEvent CellToolTip_VisibleChanged(sender, e)
