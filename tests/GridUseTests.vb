@@ -31,6 +31,13 @@ Public Class GridUseTests
     Private Shared Function KeyBox(g As RaltaLia) As Control
         Return g.Controls("TextBoxKeyPreview")
     End Function
+    ''' <summary>The control that holds the keyboard focus in c, where the keyboard's keys go.</summary>
+    Private Shared Function FocusedIn(c As Control) As Control
+        For Each x As Control In c.Controls
+            If x.ContainsFocus Then Return If(x.Focused, x, FocusedIn(x))
+        Next
+        Return c
+    End Function
     Private Shared Sub Scroll(sb As Control, t As ScrollEventType, Optional v As Integer = 0)
         GetType(ScrollBar).GetMethod("OnScroll", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(sb, {New ScrollEventArgs(t, v)})
     End Sub
@@ -76,6 +83,37 @@ Public Class GridUseTests
         Key(kp, Keys.D9, "9"c)
         Assert.False(g.Focusing.Editable)
         Forms.sample08.Close()
+    End Sub
+
+    <Fact>
+    Public Sub AfterAnEditEndsTheKeysReachTheGridAgain()
+        Dim g = NewGrid(6, 4), f = g.FindForm, tb = g.Focusing.EditerTextBox
+        g.Draw()
+        g.Focusing.SetFocus(1, 1)
+        KeyBox(g).Focus()
+        For Each ender In {(Keys.Return, ChrW(13)), (Keys.Escape, ChrW(27))}
+            Raise(g, "OnDoubleClick", EventArgs.Empty)
+            Assert.True(tb.Focused)
+            Key(FocusedIn(f), ender.Item1, ender.Item2)
+            Assert.False(tb.Visible)
+            Dim r = g.Focusing.Row
+            Key(FocusedIn(f), Keys.Down)
+            Assert.Equal(r + 1, g.Focusing.Row)
+            Key(FocusedIn(f), Keys.D5, "5"c)
+            Assert.Equal("5", tb.Text)
+        Next
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub APressWhoseReleaseIsHandledFirstFocusesTheCellAndLeavesNoDrag()
+        Dim g = NewGrid(6, 4)
+        g.Draw()
+        g.BeginInvoke(Sub() Mouse(g, "OnMouseUp", Mid(g, 1, 1), MouseButtons.Left))
+        Mouse(g, "OnMouseDown", Mid(g, 1, 1), MouseButtons.Left)
+        Mouse(g, "OnMouseMove", Mid(g, 3, 2))
+        Assert.Equal({1, 1, 1, 1}, {g.Focusing.Row1, g.Focusing.Col1, g.Focusing.Row2, g.Focusing.Col2})
+        g.FindForm.Close()
     End Sub
 
     <Fact>

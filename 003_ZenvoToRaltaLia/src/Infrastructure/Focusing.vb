@@ -2173,6 +2173,9 @@ Namespace Infrastructure
                 Case Else
 
             End Select
+            ' A hidden editor keeps the focus under Mono, so the key box takes it back while the
+            ' grid is still the form's active control, that is, unless the focus is leaving it.
+            If CKG.ContainsFocus AndAlso CKG.FindForm.ActiveControl Is CKG Then CKG.TextBoxKeyPreview.Focus()
             ' Lets the hidden editor repaint away. It can also dispatch queued input before
             ' EditersRow and EditersCol are cleared.
             System.Windows.Forms.Application.DoEvents()
@@ -2293,6 +2296,8 @@ Namespace Infrastructure
             Else
                 CKG.ClipboardA.FromClipBoard(row1, col1, row2, col2, True, False, False)
             End If
+            ' A closed message box gives the focus to nothing, so the key box takes it back.
+            If CKG.FindForm.ActiveControl Is CKG Then CKG.TextBoxKeyPreview.Focus()
 
             ' After a cut is pasted the source range is deleted. The cut state itself is left as
             ' it is here.

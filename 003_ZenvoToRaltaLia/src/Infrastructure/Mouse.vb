@@ -610,6 +610,8 @@ ErrorCatch:
                         DragA.Start()
                         CKG.FocusingA.SetFocusByMouse(RowIndexA, ColIndexA)
                     End If
+                    ' A release already handled inside GetNewData found nothing to finish.
+                    If FLGMouseUp Then Ckg_MouseUp(sender, e)
                 Case System.Windows.Forms.MouseButtons.Right
                     If UseContextMenuA AndAlso CKG.FocusingA.IsFocused Then ShowContextMenu()
             End Select
