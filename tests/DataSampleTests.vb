@@ -74,6 +74,12 @@ Public Class DataSampleTests
         Assert.True(ks.Visible)
         Assert.Equal("これが、バブルです。", ks.TextValue)
         g.CommentPopUp.Hide()
+        ' Column 2 (購入) is the checkbox column: "0" unchecked, "" undecided, anything else checked.
+        For Each t In {(1, CheckState.Checked), (5, CheckState.Indeterminate), (7, CheckState.Unchecked)}
+            g.Focusing.SetFocus(t.Item1, 2)
+            Raise(g, "OnDoubleClick", EventArgs.Empty)
+            Assert.Equal(t.Item2, g.Focusing.EditerCheckBox.CheckState)
+        Next
         ' Double-click opens the cell's editor, and moving on writes its value back; the bar has none.
         For Each c In {3, 4, 5}
             g.Focusing.SetFocus(1, c)
@@ -123,7 +129,8 @@ Public Class DataSampleTests
         Dim votes = Enumerable.Range(2, 15).Select(Function(r) CDbl(g.Values.ValueString(r, 3))).ToArray
         Assert.Equal(votes.OrderByDescending(Function(x) x), votes)
         Dim mean = votes.Average, sd = Math.Sqrt(votes.Sum(Function(x) (x - mean) ^ 2) / 14)
-        Assert.Equal({"平均", "標準偏差"}, {g.Values.ValueString(g.Rows - 2, 0), g.Values.ValueString(g.Rows - 1, 0)})
+        ' The 15 candidates (rows 2 to 16) are followed at once by the two summary rows.
+        Assert.Equal({"平均", "標準偏差", "19"}, {g.Values.ValueString(17, 0), g.Values.ValueString(18, 0), g.Rows.ToString})
         Assert.Equal(mean, CDbl(g.Values.ValueString(g.Rows - 2, 3)), 6)
         Assert.Equal(sd, CDbl(g.Values.ValueString(g.Rows - 1, 3)), 6)
         Assert.Equal(10 * (786 - mean) / sd + 50, CDbl(g.Values.ValueString(16, 4)), 6)

@@ -46,7 +46,7 @@ Public Class GridUseTests
     Public Sub EditingOpensTheCellsEditorAndEnterOrLeavingEndsIt()
         DoubleClickMenuRow(8)
         Dim g = Forms.sample08.RaltaLia1, kp = KeyBox(g), log As New List(Of String)
-        Dim tb = g.Focusing.EditerTextBox, cb = g.Focusing.EditerComboBox
+        Dim ck = g.Focusing.EditerCheckBox, cb = g.Focusing.EditerComboBox
         AddHandler g.BeforeCellChange, Sub(s, e) log.Add("Before")
         AddHandler g.AfterCellChange, Sub(s, e) log.Add("After")
         AddHandler g.EnterEditable, Sub(s, e) log.Add("Enter" & e.Row & e.Col)
@@ -54,14 +54,13 @@ Public Class GridUseTests
         AddHandler g.ExitedEditable, Sub(s, e) log.Add("Exited")
         Click(g, Mid(g, 2, 2))
         Raise(g, "OnDoubleClick", EventArgs.Empty)
-        Assert.True(tb.Visible)
-        Assert.Equal(g.Cell(2, 2).Value, tb.Text)
-        tb.Text = "abc"
-        Key(tb, Keys.Return, ChrW(13))
-        Assert.Equal("abc", g.Cell(2, 2).Value)
+        Assert.True(ck.Visible)
+        ck.CheckState = CheckState.Unchecked
+        Key(ck, Keys.Return, ChrW(13))
+        Assert.Equal("0", g.Cell(2, 2).Value)
         Assert.Equal({2, 3}, {g.Focusing.Row, g.Focusing.Col})
         Assert.False(g.Focusing.Editable)
-        Assert.Equal("Before,After,Enter22,Before,Exit abc,Exited,After", String.Join(",", log))
+        Assert.Equal("Before,After,Enter22,Before,Exit 0,Exited,After", String.Join(",", log))
         ' Typing opens the dropdown with the character typed; clicking another cell ends it.
         Key(kp, Keys.X, "x"c)
         Assert.True(cb.Visible)

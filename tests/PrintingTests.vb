@@ -55,6 +55,23 @@ Public Class PrintingTests
     End Sub
 
     <Fact>
+    Public Sub ForAllEndsAPageAtTheLastWholeColumn()
+        DoubleClickMenuRow(7)
+        Dim f = Forms.sample07
+        f.RaltaLia1.Col(0).Width = 310
+        Dim pages = Preview(f.RaltaLia1.Printing.PrintDocumentForAll)
+        f.Close()
+        ' Columns 0 to 5 end at 101 + 310 + 5 * 60 = 711 with their closing line and, at 712, its
+        ' shadow. Column 6 would cross the margin, so nothing of it may follow.
+        Assert.Equal(2, pages.Length)
+        Assert.True(Inked(pages(0), New Rectangle(711, 100, 1, 700)))
+        Assert.False(Inked(pages(0), New Rectangle(713, 100, pages(0).Width - 813, pages(0).Height - 200)))
+        ' Page 2 starts with column 6: columns 6 to 9 end at 101 + 4 * 60 = 341.
+        Assert.True(Inked(pages(1), New Rectangle(341, 100, 1, 700)))
+        Assert.False(Inked(pages(1), New Rectangle(343, 100, 300, pages(1).Height - 200)))
+    End Sub
+
+    <Fact>
     Public Sub Sample13PreviewsTheBarcodeGrid()
         DoubleClickMenuRow(13)
         Dim pages = Preview(Forms.sample13.RaltaLia1.Printing.PrintDocumentForAll)

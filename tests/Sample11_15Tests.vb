@@ -119,7 +119,9 @@ Public Class Sample11_15Tests
                 Dim k = b.GetPixel(x.Left - g.Left + 4, x.Top - g.Top + 4)
                 Assert.True(k.R > 240 AndAlso k.B < 235, k.ToString)
             End Using
-            Forms.sample16.Close()
+            ' Its close button brings the menu back.
+            Forms.sample16.ButtonClose.PerformClick()
+            Assert.True(Forms.sample02.Visible)
         Finally
             Environment.SetEnvironmentVariable("XDG_DESKTOP_DIR", was)
             Directory.Delete(desk, True)

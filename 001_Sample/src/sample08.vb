@@ -104,7 +104,7 @@ Public Class sample08
             .Col(1).CellType = CellTypes.ProgressBar
             .Col(1).TextStyle.Alignment = StringAlignmentHV.CenterCenter
             .Col(1).TextStyle.FormatString = "#.0"
-            .Col(2).CellType = CellTypes.TextBox
+            .Col(2).CellType = CellTypes.CheckBox
             .Col(3).CellType = CellTypes.Dropdown
             .Col(4).CellType = CellTypes.DropDownList
             .Col(5).CellType = CellTypes.TextBox

@@ -81,8 +81,7 @@ Public Class sample12
         With RaltaLia1
             .DefaultCell.Appearance = CellFrameAppearance.Rise
             .Cols = 5
-            ' The two header rows and the empty row that the loop below fills first.
-            .Rows = 3
+            .Rows = 2
             .FixedRows = 2
 
             .Col(1, 2).Width = 125                          '固定幅は、アラインメントの設定結果を
@@ -111,6 +110,7 @@ Public Class sample12
 
             While dr.Read
 
+                .Rows += 1
                 .Values(.Rows - 1, 0) = dr("name1").ToString
                 .Values(.Rows - 1, 1) = dr("name2").ToString
                 .Values(.Rows - 1, 2) = dr("group").ToString
@@ -122,7 +122,6 @@ Public Class sample12
                 ' appended after the loop, so those two rows must stay last in the grid.
                 .Values.Expression(.Rows - 1, 4) = "10 * (cell(curRow,3) - cell(rows-2,3)) / cell(rows-1,3) + 50"
 
-                .Rows += 1
             End While
 
             .Rows += 1

@@ -412,15 +412,16 @@ Namespace Infrastructure
         ''' <summary>
         ''' Prints the grid on one page. BackColor, Size and Margins are switched to the page's
         ''' values for the pass and put back afterwards; NeverDrawA keeps Draw from running a screen
-        ''' pass with those values.
+        ''' pass with those values. The size is the page's less trim: the whole-grid printing passes
+        ''' what it cut off the margin bounds, so that a page ends at its last whole column and row.
         ''' </summary>
-        Friend Sub DrawForPrint(ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        Friend Sub DrawForPrint(ByVal e As System.Drawing.Printing.PrintPageEventArgs, Optional ByVal trim As Size = Nothing)
 
             Dim margintobeused As System.Drawing.Printing.Margins = Me.MarginsA
             Dim sizetobeused As Size = CKG.Size
             Dim colortobeused As Color = Me.CKG.BackColor
             Me.CKG.BackColor = Color.White
-            Me.CKG.Size = e.PageBounds.Size
+            Me.CKG.Size = e.PageBounds.Size - trim
             Me.MarginsA = e.PageSettings.Margins
             Me.NeverDrawA = True
 

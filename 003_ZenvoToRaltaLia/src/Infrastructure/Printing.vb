@@ -98,9 +98,10 @@ Namespace Infrastructure
                 LastRightBottom.X = CKG.DrawingA.DAT_ArrayCol(CKG.DrawingA.DAT_ArrayCol.GetUpperBound(0)).Index
             End If
 
-            ' The current HasMorePages is passed through unchanged. The real value is set just
+            ' The page is drawn at the trimmed size, 3 pixels more to keep the last column's and
+            ' row's closing line and its shadow past LocationPlusSize. HasMorePages is set just
             ' below, after drawing.
-            PrintPageA(sender, e, e.HasMorePages)
+            CKG.DrawingA.DrawForPrint(e, e.MarginBounds.Size - CKG.Size - New Size(3, 3))
 
             ' On the last page, restore position, drawing, visibility and size, and clear
             ' IsPrintAll so the next job starts from the top.
