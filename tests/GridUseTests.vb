@@ -23,10 +23,11 @@ Public Class GridUseTests
         Mouse(g, "OnMouseDown", p, b)
         Mouse(g, "OnMouseUp", p, b)
     End Sub
-    ''' <summary>A key as Windows sends it: KeyDown, then the KeyPress of its character if any.</summary>
+    ''' <summary>A key as Windows sends it: KeyDown, the KeyPress of its character if any, KeyUp.</summary>
     Private Shared Sub Key(c As Control, k As Keys, Optional ch As Char = Nothing)
         Raise(c, "OnKeyDown", New KeyEventArgs(k))
         If ch <> Nothing Then Raise(c, "OnKeyPress", New KeyPressEventArgs(ch))
+        Raise(c, "OnKeyUp", New KeyEventArgs(k))
     End Sub
     Private Shared Function KeyBox(g As RaltaLia) As Control
         Return g.Controls("TextBoxKeyPreview")
@@ -101,6 +102,20 @@ Public Class GridUseTests
             Key(FocusedIn(f), Keys.D5, "5"c)
             Assert.Equal("5", tb.Text)
         Next
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub EnterThatCannotMoveEndsTheEditAndTheNextCharacterOpensTheEditor()
+        Dim g = NewGrid(6, 4), f = g.FindForm, tb = g.Focusing.EditerTextBox
+        g.Draw()
+        g.Focusing.SetFocus(1, 3)
+        KeyBox(g).Focus()
+        Key(FocusedIn(f), Keys.A, "a"c)
+        Key(FocusedIn(f), Keys.Return, ChrW(13))
+        Assert.Equal({"a", "False"}, {g.Cell(1, 3).Value, tb.Visible.ToString})
+        Key(FocusedIn(f), Keys.C, "c"c)
+        Assert.Equal("c", tb.Text)
         f.Close()
     End Sub
 

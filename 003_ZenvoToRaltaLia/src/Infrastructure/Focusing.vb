@@ -18,6 +18,7 @@ Namespace Infrastructure
         ''' <summary>
         ''' Set by Enter when it moves the focus. The KeyPress of the same Enter then reaches
         ''' ShowEditer, which only clears it and does nothing, so the cell moved to opens no editor.
+        ''' KeyUp of the same Enter clears it in any case.
         ''' </summary>
         Private IsKillKeyPress As Boolean   '<キーを押した>の後KeyPress()で何もしないようにするフラグ
         ''' <summary>
@@ -3697,6 +3698,8 @@ Namespace Infrastructure
 
         Friend Sub KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
             If CKG.DrawingA.IsNoCell Then Exit Sub
+            ' Releasing Enter ends its IsKillKeyPress, also where its KeyPress opened nothing.
+            If e.KeyCode = Keys.Return Then IsKillKeyPress = False
             ' Releasing Shift ends a Shift+arrow gesture; the next one picks its edge afresh.
             If e.KeyCode = Keys.ShiftKey OrElse e.KeyCode = Keys.Shift Then
                 AdjustSelectDirNS = Direction.none
