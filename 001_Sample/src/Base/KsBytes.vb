@@ -26,9 +26,9 @@ Friend Class KsBytes
         ' エラーを返す
         FromBytes = Nothing
 
-        ' If GetEncoding fails on the next line, tempB keeps Encoding.Default. Decoding then
-        ' silently uses the system ANSI code page.
-        Dim tempB As Encoding = Encoding.Default
+        ' If GetEncoding fails on the next line, tempB stays Nothing. GetString then raises and
+        ' the function returns Nothing.
+        Dim tempB As Encoding = Nothing
 
         tempB = Encoding.GetEncoding(codePage)
 
@@ -53,9 +53,9 @@ Friend Class KsBytes
         ' エラーを返す
         FromBytes = Nothing
 
-        Dim tempB As Encoding = Encoding.Default
+        Dim tempB As Encoding = Nothing
 
-        ' An unknown code page number leaves tempB as Encoding.Default, as in the overload above.
+        ' An unknown code page number leaves tempB as Nothing, as in the overload above.
         tempB = Encoding.GetEncoding(codePage)
 
         Return tempB.GetString(OriginBytes)
