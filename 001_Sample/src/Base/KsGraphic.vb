@@ -184,7 +184,7 @@ Friend Class KsGraphic
             If k > 255 Then k = 255
 
             Select Case CInt(i)
-                Case 0
+                Case 0, 6
                     iR = vV
                     iG = k
                     iB = m
@@ -479,8 +479,8 @@ Friend Class KsGraphic
         ' Forward full-range BT.601. Cr and Cb are offset by 128, so black gives Y 0, Cr 128, Cb
         ' 128.
         YCrCb.Y = CSng(0.299R * color.R + 0.587R * color.G + 0.114R * color.B)
-        YCrCb.Cr = CSng(0.5R * color.R - 0.419R * color.G - 0.081R * color.B + 128.0R)
-        YCrCb.Cb = CSng(-0.169R * color.R - 0.332R * color.G + 0.5R * color.B + 128.0R)
+        YCrCb.Cr = CSng(System.Math.Min(255.0R, 0.5R * color.R - 0.419R * color.G - 0.081R * color.B + 128.0R))
+        YCrCb.Cb = CSng(System.Math.Min(255.0R, -0.169R * color.R - 0.332R * color.G + 0.5R * color.B + 128.0R))
 
         Return YCrCb
 
