@@ -511,12 +511,12 @@ Friend Class ZenneRen
             'ソートの基準と比較しレコード位置を特定
             If order = SortOrder.Ascending Then
                 If sortType = SortType.ByNumber Then
-                    ' Numeric keys go through CLng, so fractions are rounded to whole numbers
-                    ' before comparing. For example, 1.2 and 0.8 both become 1 and count as equal.
-                    Do While CLng(arrayObj(key, Left)) < CLng(comparison(key))
+                    ' Numeric keys go through CDbl, so fractions are kept when comparing. For
+                    ' example, 1.2 sorts before 1.4.
+                    Do While CDbl(arrayObj(key, Left)) < CDbl(comparison(key))
                         Left = Left + 1
                     Loop
-                    Do While CLng(arrayObj(key, Right)) > CLng(comparison(key))
+                    Do While CDbl(arrayObj(key, Right)) > CDbl(comparison(key))
                         Right = Right - 1
                     Loop
                 Else
@@ -531,10 +531,10 @@ Friend Class ZenneRen
                 End If
             Else
                 If sortType = SortType.ByNumber Then
-                    Do While CLng(arrayObj(key, Left)) > CLng(comparison(key))
+                    Do While CDbl(arrayObj(key, Left)) > CDbl(comparison(key))
                         Left = Left + 1
                     Loop
-                    Do While CLng(arrayObj(key, Right)) < CLng(comparison(key))
+                    Do While CDbl(arrayObj(key, Right)) < CDbl(comparison(key))
                         Right = Right - 1
                     Loop
                 Else
@@ -737,7 +737,7 @@ Friend Class ZenneRen
                 ' String and other class-typed members are skipped, so only value types such as
                 ' numbers, dates, enums and structures are copied. A same-named member of an
                 ' incompatible type makes SetValue throw.
-                If Not IsNothing(destinationProperty) AndAlso destinationProperty.PropertyType.IsClass = False Then
+                If Not IsNothing(destinationProperty) AndAlso destinationProperty.PropertyType.IsClass = False AndAlso destinationProperty.CanWrite Then
                     If exclusionList <> "" Then 'Is There Items?
                         If FindFirst(element, sourceProperties(f).Name) = -1 Then
                             destinationProperty.SetValue(destinationClass, sourceProperties(f).GetValue(sourceClass, Nothing), Nothing)
@@ -803,8 +803,8 @@ Friend Class ZenneRen
 
         Dim ansSTR As String
 
-        ' Only Nothing is caught here. A DBNull or an empty string is handled by each case below.
-        If IsNothing(value) Then
+        ' Nothing and DBNull are caught here. An empty string is handled by each case below.
+        If IsNothing(value) OrElse IsDBNull(value) Then
             Return "NULL"
         End If
 
@@ -828,12 +828,12 @@ Friend Class ZenneRen
                     Return "NULL"
                 End If
 
-                ' Quotes and backslashes are both doubled. For example, O'Neil\x becomes
-                ' 'O''Neil\\x'.
+                ' Quotes and backslashes are both doubled inside an escape string literal. For
+                ' example, O'Neil\x becomes E'O''Neil\\x'.
                 str = str.Replace("'", "''")
                 str = str.Replace("\", "\\")
 
-                Return "'" & str & "'"
+                Return "E'" & str & "'"
 
             Case ToSQLType.PgDate
                 Return "'" & CDate(value).ToString("yyyy-MM-dd") & "'"
@@ -878,13 +878,13 @@ Friend Class ZenneRen
 
             Case ToSQLType.JetDate
                 ' Jet date literals put the month first.
-                Return "#" & CDate(value).ToString("MM/dd/yyyy") & "#"
+                Return "#" & CDate(value).ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture) & "#"
 
             Case ToSQLType.JetTime
                 Return "#" & CDate(value).ToString("H:mm:ss") & "#"
 
             Case ToSQLType.JetDateTime
-                Return "#" & CDate(value).ToString("MM/dd/yyyy H:mm:ss") & "#"
+                Return "#" & CDate(value).ToString("MM/dd/yyyy H:mm:ss", Globalization.CultureInfo.InvariantCulture) & "#"
 
             ' Any type not listed yields NULL.
             Case Else
@@ -956,9 +956,9 @@ Friend Class ZenneRen
                 ymdAry(cnt) = CInt(ymdStrAry(cnt))
                 timeAry(cnt) = CInt(timeStrAry(cnt))
             Next
-            ' Years 0 to 28 become 2000 to 2028 and 29 to 98 become 1929 to 1998. For example, 05
+            ' Years 0 to 28 become 2000 to 2028 and 29 to 99 become 1929 to 1999. For example, 05
             ' gives 2005 and 45 gives 1945.
-            If ymdAry(0) < 99 AndAlso Not ymdAry(0) < 0 Then
+            If ymdAry(0) < 100 AndAlso Not ymdAry(0) < 0 Then
                 If ymdAry(0) < 29 Then
                     ymdAry(0) += 2000
                 Else
@@ -973,7 +973,7 @@ Friend Class ZenneRen
             For cnt = 0 To 2
                 ymdAry(cnt) = CInt(ymdStrAry(cnt))
             Next
-            If ymdAry(0) < 99 AndAlso Not ymdAry(0) < 0 Then
+            If ymdAry(0) < 100 AndAlso Not ymdAry(0) < 0 Then
                 If ymdAry(0) < 29 Then
                     ymdAry(0) += 2000
                 Else
@@ -1238,8 +1238,8 @@ Friend Class ZenneRen
         Dim counter As Integer = 0
 
         extensionStr = System.IO.Path.GetExtension(fileName)
-        directoryAndNameStr = System.IO.Path.GetDirectoryName(fileName) & "\" _
-                            & System.IO.Path.GetFileNameWithoutExtension(fileName)
+        directoryAndNameStr = System.IO.Path.Combine(If(System.IO.Path.GetDirectoryName(fileName), ""), _
+                            System.IO.Path.GetFileNameWithoutExtension(fileName))
 
 
         resultStr = directoryAndNameStr
