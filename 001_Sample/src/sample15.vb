@@ -116,12 +116,15 @@ Public Class sample15
         End With
         ' The file is read using the system's default code page.
         Dim SR As System.IO.StreamReader = My.Computer.FileSystem.OpenTextFileReader(FileName, System.Text.Encoding.Default)   ' ファイルを読み込む
-        Call Me.RaltaLia1.Values.FromCSV(SR.ReadToEnd)                ' 読み込み処理を行う
-        ' The grid is redrawn so the loaded values appear. Without this, the old display would
-        ' stay.
-        Call Me.RaltaLia1.Draw()                                      ' 描画
-        Call SR.Close()                                             ' ファイルを閉じる
-        Call SR.Dispose()                                           ' リソース破棄
+        Try
+            Call Me.RaltaLia1.Values.FromCSV(SR.ReadToEnd)                ' 読み込み処理を行う
+            ' The grid is redrawn so the loaded values appear. Without this, the old display would
+            ' stay.
+            Call Me.RaltaLia1.Draw()                                      ' 描画
+        Finally
+            Call SR.Close()                                             ' ファイルを閉じる
+            Call SR.Dispose()                                           ' リソース破棄
+        End Try
     End Sub
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
@@ -177,10 +180,13 @@ Public Class sample15
             FileName = .FileName
         End With
         Dim SR As System.IO.StreamReader = My.Computer.FileSystem.OpenTextFileReader(FileName, System.Text.Encoding.Default)   ' ファイルを読み込む
-        Call Me.RaltaLia1.Grid.SetAllWidth(SR.ReadToEnd, True)          ' 列幅設定
-        Call Me.RaltaLia1.Draw()                                  ' 描画
-        Call SR.Close()                                         ' ファイルを閉じる
-        Call SR.Dispose()                                       ' リソース破棄
+        Try
+            Call Me.RaltaLia1.Grid.SetAllWidth(SR.ReadToEnd, True)          ' 列幅設定
+            Call Me.RaltaLia1.Draw()                                  ' 描画
+        Finally
+            Call SR.Close()                                         ' ファイルを閉じる
+            Call SR.Dispose()                                       ' リソース破棄
+        End Try
     End Sub
 
     Private Sub Button7_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button7.Click
@@ -211,9 +217,12 @@ Public Class sample15
             FileName = .FileName
         End With
         Dim SR As System.IO.StreamReader = My.Computer.FileSystem.OpenTextFileReader(FileName, System.Text.Encoding.Default)   ' ファイルを読み込む
-        Call Me.RaltaLia1.Grid.SetAllHeight(SR.ReadToEnd, True)   ' 行の高さ設定
-        Call Me.RaltaLia1.Draw()                                  ' 描画
-        Call SR.Close()                                         ' ファイルを閉じる
-        Call SR.Dispose()                                       ' リソース破棄
+        Try
+            Call Me.RaltaLia1.Grid.SetAllHeight(SR.ReadToEnd, True)   ' 行の高さ設定
+            Call Me.RaltaLia1.Draw()                                  ' 描画
+        Finally
+            Call SR.Close()                                         ' ファイルを閉じる
+            Call SR.Dispose()                                       ' リソース破棄
+        End Try
     End Sub
 End Class
