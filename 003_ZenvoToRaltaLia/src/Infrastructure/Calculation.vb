@@ -178,8 +178,8 @@ Namespace Infrastructure
                 ExpStrC = ExpStrC.Replace(vbTab & "curcol" & vbTab, vbTab & colA.ToString & vbTab)
                 ExpStrC = ExpStrC.Replace(vbTab & "rows" & vbTab, vbTab & CKG.Rows.ToString & vbTab)
                 ExpStrC = ExpStrC.Replace(vbTab & "cols" & vbTab, vbTab & CKG.Cols.ToString & vbTab)
-                ExpStrC = ExpStrC.Replace(vbTab & "pi" & vbTab, vbTab & Math.PI.ToString & vbTab)
-                ExpStrC = ExpStrC.Replace(vbTab & "e" & vbTab, vbTab & Math.E.ToString & vbTab)
+                ExpStrC = ExpStrC.Replace(vbTab & "pi" & vbTab, vbTab & Math.PI.ToString(System.Globalization.CultureInfo.InvariantCulture) & vbTab)
+                ExpStrC = ExpStrC.Replace(vbTab & "e" & vbTab, vbTab & Math.E.ToString(System.Globalization.CultureInfo.InvariantCulture) & vbTab)
                 ' Removing the tabs joins the text back together, e.g. "cell(currow-1,0)" on row 5
                 ' becomes "cell(5-1,0)".
                 ExpStrC = ExpStrC.Replace(vbTab, "")
@@ -281,7 +281,7 @@ Namespace Infrastructure
                                         "Row: " & rowA.ToString & " Col: " & colA.ToString)
                         Else
                             'エラー見つけない
-                            Step1Exp(0, j) = CalcFunction(Step1Exp(0, j), rowA, colA, useScript).ToString
+                            Step1Exp(0, j) = CalcFunction(Step1Exp(0, j), rowA, colA, useScript).ToString(System.Globalization.CultureInfo.InvariantCulture)
                         End If
                     End If
                     ExpStrC &= Step1Exp(0, j)

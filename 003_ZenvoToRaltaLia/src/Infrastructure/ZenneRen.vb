@@ -878,9 +878,9 @@ Namespace Infrastructure
 
             ' Evaluate実行
             For pos = 0 To element.GetUpperBound(0)
-                If IsNumeric(element(pos)) Then
+                If Double.TryParse(element(pos), System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, num1) Then
                     ReDim Preserve stackEval(stackEval.GetUpperBound(0) + 1)
-                    stackEval(stackEval.GetUpperBound(0)) = CDbl(element(pos))
+                    stackEval(stackEval.GetUpperBound(0)) = num1
                 Else
                     num1 = stackEval(stackEval.GetUpperBound(0) - 1)
                     num2 = stackEval(stackEval.GetUpperBound(0))
