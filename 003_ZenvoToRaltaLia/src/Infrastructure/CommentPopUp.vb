@@ -535,6 +535,10 @@ Namespace Infrastructure
             CKG.KsFloatingTextBox.Bottom - 4)
           End If
         End If
+        myPen.Dispose()
+        myLineCap.Dispose()
+        cp.Dispose()
+        g.Dispose()
       End If
     End Sub
 
