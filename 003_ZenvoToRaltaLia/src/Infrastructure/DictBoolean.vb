@@ -185,9 +185,9 @@ Namespace Infrastructure
                     Exit Sub
             End Select
             ' Picks between probing every position in the rectangle and scanning the stored cell
-            ' keys. The choice compares the stored count times DeleteRatio against the rectangle's
-            ' area.
-            If DictionaryA.Count * CKG.DeleteRatio < (row2 - row1) * (col2 - col1) Then
+            ' keys. Row and column ranges are always probed. For cells, the choice compares the
+            ' stored count times DeleteRatio against the rectangle's area.
+            If cellTypeA <> CellKind.Cell OrElse DictionaryA.Count * CKG.DeleteRatio < (row2 - row1) * (col2 - col1) Then
                 For row = row1 To row2
                     For col = col1 To col2
                         Delete(row, col, cellTypeA)
@@ -393,6 +393,14 @@ Namespace Infrastructure
                                 End If
                             Next
                         Next
+                        For row = CKG.DicGrid.Rows - (lastIndex - firstIndex + 1) To CKG.DicGrid.Rows - 1
+                            distKey = CkgKsFunc.KeyInt64(row, col, CellKind.Row)
+                            DictionaryRC.Remove(distKey)
+                            For col = minIndex To CKG.DicGrid.Cols - 1
+                                distKey = CkgKsFunc.KeyInt64(row, col, CellKind.Cell)
+                                DictionaryA.Remove(distKey)
+                            Next
+                        Next
                     Else
                         ' Sparse path: stored keys are visited once each. Keys inside the range
                         ' are dropped, and keys after it are moved.
@@ -452,6 +460,14 @@ Namespace Infrastructure
                                 Else
                                     DictionaryA.Remove(distKey)
                                 End If
+                            Next
+                        Next
+                        For col = CKG.DicGrid.Cols - (lastIndex - firstIndex + 1) To CKG.DicGrid.Cols - 1
+                            distKey = CkgKsFunc.KeyInt64(row, col, CellKind.Column)
+                            DictionaryRC.Remove(distKey)
+                            For row = minIndex To CKG.DicGrid.Rows - 1
+                                distKey = CkgKsFunc.KeyInt64(row, col, CellKind.Cell)
+                                DictionaryA.Remove(distKey)
                             Next
                         Next
                     Else
