@@ -228,10 +228,10 @@ Namespace Infrastructure
                     Exit Sub
             End Select
 
-            ' For Row or Column kind both ends are pinned to -1, so the area is 0 and the key scan
-            ' below is always used. For a cell range of 10 x 10 = 100 with 30 stored colors and a
+            ' For Row or Column kind both ends are pinned to -1, so the area is 0. Those kinds
+            ' always visit each position. For a cell range of 10 x 10 = 100 with 30 stored colors and a
             ' DeleteRatio of 3, 90 < 100, so each position is visited instead.
-            If DictionaryA.Count * CKG.DeleteRatio < (row2 - row1) * (col2 - col1) Then
+            If cellTypeA = CellKind.Row OrElse cellTypeA = CellKind.Column OrElse DictionaryA.Count * CKG.DeleteRatio < (row2 - row1) * (col2 - col1) Then
                 'When Deletion range is wide
                 For row As Integer = row1 To row2
                     For col As Integer = col1 To col2
