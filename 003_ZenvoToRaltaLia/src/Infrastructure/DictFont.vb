@@ -193,7 +193,7 @@ Friend Class DictFont
         End Select
 
         'Selected Area is Narrow or Dictionary is Big
-        If (DictionaryA.Count * CKG.DeleteRatio) < ((row2 - row1) * (col2 - col1)) Then
+        If cellTypeA <> CellKind.Cell OrElse (DictionaryA.Count * CKG.DeleteRatio) < ((row2 - row1) * (col2 - col1)) Then
             For LngRows = row1 To row2
                 For LngCols = col1 To col2
                     Delete(LngRows, LngCols, cellTypeA)
