@@ -177,9 +177,14 @@ Namespace Infrastructure
                     Next
                 Next
             Else
-                ReDim keyArray(DictionaryA.Count)
                 ' Works on a copy of the keys because entries are removed while iterating.
-                DictionaryA.Keys.CopyTo(keyArray, 0)
+                If cellTypeA = CellKind.Cell Then
+                    ReDim keyArray(DictionaryA.Count)
+                    DictionaryA.Keys.CopyTo(keyArray, 0)
+                Else
+                    ReDim keyArray(DictionaryRC.Count - 1)
+                    DictionaryRC.Keys.CopyTo(keyArray, 0)
+                End If
                 For key_index As Int32 = 0 To keyArray.GetUpperBound(0)
                     If CkgKsFunc.IsInKeyInt64(keyArray(key_index), row1, col1, row2, col2, cellTypeA, -1, -1) Then
                         Delete(keyArray(key_index), cellTypeA)
@@ -362,6 +367,14 @@ Namespace Infrastructure
                                 End If
                             Next
                         Next
+                        For row = CKG.DicGrid.Rows - (lastIndex - firstIndex + 1) To CKG.DicGrid.Rows - 1
+                            key2 = CkgKsFunc.KeyInt64(row, col, CellKind.Row)
+                            DictionaryRC.Remove(key2)
+                            For col = 0 To CKG.DicGrid.Cols - 1
+                                key2 = CkgKsFunc.KeyInt64(row, col, CellKind.Cell)
+                                DictionaryA.Remove(key2)
+                            Next
+                        Next
                     Else
                         If DictionaryA.Count > 0 Then
                             ReDim keyArray(DictionaryA.Count - 1)
@@ -417,6 +430,14 @@ Namespace Infrastructure
                                 Else
                                     DictionaryA.Remove(key2)
                                 End If
+                            Next
+                        Next
+                        For col = CKG.DicGrid.Cols - (lastIndex - firstIndex + 1) To CKG.DicGrid.Cols - 1
+                            key2 = CkgKsFunc.KeyInt64(row, col, CellKind.Column)
+                            DictionaryRC.Remove(key2)
+                            For row = 0 To CKG.DicGrid.Rows - 1
+                                key2 = CkgKsFunc.KeyInt64(row, col, CellKind.Cell)
+                                DictionaryA.Remove(key2)
                             Next
                         Next
                     Else
