@@ -203,10 +203,15 @@ Namespace Infrastructure
                 Next
             Else
                 'Loop through existing cells
-                ReDim AryKeys(DictionaryA.Count)
                 ' The keys are copied out first because removing from a Dictionary while
                 ' enumerating its Keys throws InvalidOperationException.
-                DictionaryA.Keys.CopyTo(AryKeys, 0)
+                If cellTypeA = CellKind.Row OrElse cellTypeA = CellKind.Column Then
+                    ReDim AryKeys(DictionaryRC.Count)
+                    DictionaryRC.Keys.CopyTo(AryKeys, 0)
+                Else
+                    ReDim AryKeys(DictionaryA.Count)
+                    DictionaryA.Keys.CopyTo(AryKeys, 0)
+                End If
                 For Row = 0 To AryKeys.GetUpperBound(0)
                     If CkgKsFunc.IsInKeyInt64(AryKeys(Row), row1, col1, row2, col2, cellTypeA, -1, -1) Then
                         Delete(AryKeys(Row), cellTypeA)
