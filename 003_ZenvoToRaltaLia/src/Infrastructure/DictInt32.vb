@@ -277,7 +277,8 @@ Namespace Infrastructure
             ' Chooses between visiting every position in the range and scanning the stored keys.
             ' For example, with 50 stored cells and DeleteRatio 2, the comparison is 100 against
             ' the range area. A 20 by 10 range has an area of 200, so every position is visited.
-            If Me.DictionaryA.Count * CKG.DeleteRatio < _
+            If cellTypeA <> CellKind.Cell OrElse _
+              Me.DictionaryA.Count * CKG.DeleteRatio < _
               (row2 - row1) * (col2 - col1) Then
                 '選択範囲セル数より多い場合（RaltaLiaView画面の場合などで、Key-Index表が多いのに画面のセルは狭いなどの場合）
 
@@ -534,6 +535,12 @@ Namespace Infrastructure
                                 End If
                             Next Col
                         Next Row
+                        For Row = CKG.DicGrid.Rows - (lastIndex - firstIndex + 1) To CKG.DicGrid.Rows - 1
+                            Me.DictionaryRC.Remove(CkgKsFunc.KeyInt64(Row, Col, CellKind.Row))
+                            For Col = 0 To CKG.DicGrid.Cols - 1
+                                Me.DictionaryA.Remove(CkgKsFunc.KeyInt64(Row, Col, CellKind.Cell))
+                            Next Col
+                        Next Row
 
                     Else
                         'Key-Indexをソート･参照の方が速い場合
@@ -605,6 +612,12 @@ Namespace Infrastructure
                                     Me.DictionaryA.Remove(CkgKsFunc.KeyInt64(Row, Col - (lastIndex - firstIndex + 1), _
                                              CellKind.Cell))
                                 End If
+                            Next Row
+                        Next Col
+                        For Col = CKG.DicGrid.Cols - (lastIndex - firstIndex + 1) To CKG.DicGrid.Cols - 1
+                            Me.DictionaryRC.Remove(CkgKsFunc.KeyInt64(Row, Col, CellKind.Column))
+                            For Row = 0 To CKG.DicGrid.Rows - 1
+                                Me.DictionaryA.Remove(CkgKsFunc.KeyInt64(Row, Col, CellKind.Cell))
                             Next Row
                         Next Col
 
