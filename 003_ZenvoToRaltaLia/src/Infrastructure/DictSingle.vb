@@ -239,7 +239,7 @@ Friend Class DictSingle
 
         ' DeleteRatio weighs the stored count against the range area to choose between visiting
         ' every coordinate and scanning the stored keys.
-        If Me.DictionaryA.Count * Me.CKG.DeleteRatio < (row2 - row1) * (col2 - col1) Then
+        If Me.DictionaryA.Count * Me.CKG.DeleteRatio < (row2 - row1 + 1) * (col2 - col1 + 1) Then
             For row = row1 To row2
                 For col = col1 To col2
                     Me.Delete(row, col, cellTypeA)
@@ -247,10 +247,15 @@ Friend Class DictSingle
             Next
 
         Else
-            ReDim listA(Me.DictionaryA.Count())
             ' The keys are copied first because a Dictionary cannot be changed while its Keys
             ' collection is being enumerated.
-            Me.DictionaryA.Keys.CopyTo(listA, 0)
+            If cellTypeA = CellKind.Cell Then
+                ReDim listA(Me.DictionaryA.Count() - 1)
+                Me.DictionaryA.Keys.CopyTo(listA, 0)
+            Else
+                ReDim listA(Me.DictionaryRC.Count() - 1)
+                Me.DictionaryRC.Keys.CopyTo(listA, 0)
+            End If
             For i As Integer = 0 To listA.GetUpperBound(0)
                 If Me.CkgKsFunc.IsInKeyInt64(listA(i), row1, col1, row2, col2, cellTypeA, -1, -1) Then
                     Me.Delete(listA(i), cellTypeA)
@@ -486,6 +491,13 @@ Friend Class DictSingle
                             End If
                         Next
                     Next
+                    ' Rows left vacant at the end by the shift are emptied.
+                    For rowIndex = Me.CKG.DicGrid.Rows - (lastIndex - firstIndex + 1) To Me.CKG.DicGrid.Rows - 1
+                        Me.DictionaryRC.Remove(Me.CkgKsFunc.KeyInt64(rowIndex, -1, CellKind.Row))
+                        For colIndex = 0 To Me.CKG.DicGrid.Cols - 1
+                            Me.DictionaryA.Remove(Me.CkgKsFunc.KeyInt64(rowIndex, colIndex, CellKind.Cell))
+                        Next
+                    Next
                 Else
                     If Me.DictionaryA.Count > 0 Then
                         ReDim listA(Me.DictionaryA.Count() - 1)
@@ -545,6 +557,13 @@ Friend Class DictSingle
                             Else
                                 Me.DictionaryA.Remove(newKey)
                             End If
+                        Next
+                    Next
+                    ' Columns left vacant at the end by the shift are emptied.
+                    For colIndex = Me.CKG.DicGrid.Cols - (lastIndex - firstIndex + 1) To Me.CKG.DicGrid.Cols - 1
+                        Me.DictionaryRC.Remove(Me.CkgKsFunc.KeyInt64(-1, colIndex, CellKind.Column))
+                        For rowIndex = 0 To Me.CKG.DicGrid.Rows - 1
+                            Me.DictionaryA.Remove(Me.CkgKsFunc.KeyInt64(rowIndex, colIndex, CellKind.Cell))
                         Next
                     Next
                 Else
