@@ -175,7 +175,7 @@ Namespace Infrastructure
             ' This chooses between visiting every position in the range and scanning the stored
             ' keys. Example: 40 stored cells with DeleteRatio 3 gives 120, and a range of 20 by 10
             ' gives 200, so each position is visited.
-            If DictionaryA.Count * CKG.DeleteRatio < (row2 - row1) * (col2 - col1) Then
+            If cellTypeA <> CellKind.Cell OrElse DictionaryA.Count * CKG.DeleteRatio < (row2 - row1) * (col2 - col1) Then
                 For RowIndex = row1 To row2
                     For ColIndex = col1 To col2
                         Delete(RowIndex, ColIndex, cellTypeA)
