@@ -180,10 +180,15 @@ Namespace Infrastructure
             Else
                 '------------------------------------------------------------------------------------------------------
                 '早い　なぜ???
-                ReDim Keys(DictionaryA.Count)
                 ' Keys are copied before deleting, because removing entries while enumerating the
                 ' Keys collection throws.
-                DictionaryA.Keys.CopyTo(Keys, 0)
+                If cellTypeA = CellKind.Cell Then
+                    ReDim Keys(DictionaryA.Count)
+                    DictionaryA.Keys.CopyTo(Keys, 0)
+                Else
+                    ReDim Keys(DictionaryRC.Count)
+                    DictionaryRC.Keys.CopyTo(Keys, 0)
+                End If
                 For j = 0 To Keys.GetUpperBound(0)
                     If CkgKsFunc.IsInKeyInt64(Keys(j), row1, col1, row2, col2, cellTypeA) Then
                         Me.Delete(Keys(j), cellTypeA)
