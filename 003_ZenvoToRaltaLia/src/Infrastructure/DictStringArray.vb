@@ -192,8 +192,9 @@ Namespace Infrastructure
 
             ' Chooses between visiting every coordinate in the range and testing every stored cell
             ' key. The area is (row2 - row1) * (col2 - col1); for example, rows 2..5 and cols 0..3
-            ' give 9. The forced -1 bounds make the area 0 for a row or column delete.
-            If DictionaryA.Count * CKG.DeleteRatio < (row2 - row1) * (col2 - col1) Then
+            ' give 9. The forced -1 bounds make the area 0 for a row or column delete, so those
+            ' kinds always visit every coordinate in their range.
+            If cellTypeA = CellKind.Row OrElse cellTypeA = CellKind.Column OrElse DictionaryA.Count * CKG.DeleteRatio < (row2 - row1) * (col2 - col1) Then
                 For row = row1 To row2
                     For col = col1 To col2
                         Delete(row, col, cellTypeA)
