@@ -265,10 +265,15 @@ Namespace Infrastructure
 
             Else
 
-                ReDim KeysA(DictionaryA.Count)
                 ' Keys are copied out first because a Dictionary cannot be changed while its Keys
                 ' collection is being enumerated.
-                DictionaryA.Keys.CopyTo(KeysA, 0)
+                If cellTypeA = CellKind.Row OrElse cellTypeA = CellKind.Column Then
+                    ReDim KeysA(DictionaryRC.Count - 1)
+                    DictionaryRC.Keys.CopyTo(KeysA, 0)
+                Else
+                    ReDim KeysA(DictionaryA.Count)
+                    DictionaryA.Keys.CopyTo(KeysA, 0)
+                End If
 
                 For i As Integer = 0 To KeysA.GetUpperBound(0)
 
