@@ -392,7 +392,9 @@ Namespace Infrastructure
             ' height.
             If Me.DI_IconRect.Height >= 8 Then
                 '描画する高さが8以上だったら描画する
-                Me.BGraphics.DrawImage(rectStyle.Icon.ToBitmap, Me.DI_IconRect)
+                Using iconBitmap As Bitmap = rectStyle.Icon.ToBitmap
+                    Me.BGraphics.DrawImage(iconBitmap, Me.DI_IconRect)
+                End Using
             ElseIf Me.DI_IconRect.Height > 3 Then
                 '描画する高さが8より小さいけど4以上だったら4く感じの模様を描画する
                 Me.DI_IconRect.X = ValueAreaRect.Left + CInt((ValueAreaRect.Width - 3) / 2.0)
@@ -625,6 +627,7 @@ Namespace Infrastructure
             Me.DF_PenBottom.Dispose()
             Me.DOF_PenBottom.Dispose()
             Me.DOF_PenRight.Dispose()
+            Me.DF_PenShadow.Dispose()
             Me.DC_SolidBrush.Dispose()
             Me.DC_Pen.Dispose()
             Me.DI_SolidBrush.Dispose()
