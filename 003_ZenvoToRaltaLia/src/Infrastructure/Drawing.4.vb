@@ -1206,7 +1206,7 @@ Namespace Infrastructure
                         ' cell's own style 1 draws here.
                         DF_ShadowLine.y1 = DF_BottomLinePoints.y1
                         DF_ShadowLine.y2 = DF_BottomLinePoints.y1 _
-                                           + Math.Ceiling(DF_rectStyle.BottomWidth / 2)
+                                           + Math.Ceiling(DF_rectStyle.BottomWidth / 2) - 1
                         If DF_ShadowLine.y1 = DF_ShadowLine.y2 Then
                             DF_ShadowLine.y2 = DF_ShadowLine.y2 + 0.1
                         End If
@@ -1297,7 +1297,7 @@ Namespace Infrastructure
 
                             Select Case OrgMergeAppearance(DF_RowPos - 1, DF_ColPos)
                                 Case 1
-                                    DF_PenShadow.Color = ColorLightnessChange(DF_rectStyle.RightColor, _
+                                    DF_PenShadow.Color = ColorLightnessChange(DF_rectStyle.LeftColor, _
                                                                               BrightColorRatioA)
                                 Case 2
                                     DF_PenShadow.Color = ColorLightnessChange(OrgMergeBackColor(DF_RowPos - 1, DF_ColPos), _
@@ -1332,7 +1332,7 @@ Namespace Infrastructure
 
                         Select Case OrgMergeAppearance(DF_RowPos + 1, DF_ColPos)
                             Case 1
-                                DF_PenShadow.Color = ColorLightnessChange(DF_rectStyle.RightColor, _
+                                DF_PenShadow.Color = ColorLightnessChange(DF_rectStyle.LeftColor, _
                                                                           ShadowColorRatioA)
                             Case 2
                                 DF_PenShadow.Color = ColorLightnessChange(OrgMergeBackColor(DF_RowPos + 1, DF_ColPos), _
