@@ -363,7 +363,9 @@ Partial Public Class Drawing
         If DAT_HorizontalScrollVisible And DAT_VerticalScrollVisible Then
             ScrollCornerRect = New Rectangle(CKG.VScrollBar1.Left, CKG.HScrollBar1.Top, _
              CKG.VScrollBar1.Width, CKG.HScrollBar1.Height)
-            BGraphics.FillRectangle(New SolidBrush(Color.FromArgb(237, 237, 237)), ScrollCornerRect)
+            Using ScrollCornerBrush As New SolidBrush(Color.FromArgb(237, 237, 237))
+                BGraphics.FillRectangle(ScrollCornerBrush, ScrollCornerRect)
+            End Using
         End If
         'パン。
         If PanVisibleA Then
@@ -587,7 +589,7 @@ ExitDoPan:
                                 Case ScrollEventType.LargeDecrement
                                     RowOrColIndexA = PreviewLargeDecrementCol(CKG.DicGrid.LeftCol)
                                 Case ScrollEventType.LargeIncrement
-                                    RowOrColIndexA = ScrollIndexA.ColLineNumber(CKG.DicGrid.LeftCol) + CKG.SeenColLines - 2
+                                    RowOrColIndexA = ScrollIndexA.Col(ScrollIndexA.ColLineNumber(CKG.DicGrid.LeftCol) + CKG.SeenColLines - 2)
                             End Select
                             If CKG.DicGrid.LeftCol <> RowOrColIndexA Then
                                 CKG.DicGrid.LeftCol = RowOrColIndexA
