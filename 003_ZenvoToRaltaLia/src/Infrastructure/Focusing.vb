@@ -1098,6 +1098,7 @@ Namespace Infrastructure
                             For j = SFMnewCol1 To SFMnewCol2
                                 If 0 <= i AndAlso 0 <= j Then
                                     If CKG.DicCanFocus.GetValue(i, j, CellKind.Cell) = False Then
+                                        If isShowBusy Then CKG.Cursor = TempCursor
                                         IsNowSetingFocus = False
                                         Throw New InvalidAccessException(CKG.ResMan.GetString("Err033"))
                                     End If
@@ -1122,6 +1123,7 @@ Namespace Infrastructure
                         For j = SFMnewCol1 To SFMnewCol2
                             If 0 <= j Then
                                 If CKG.DicCanFocus.GetValue(-1, j, CellKind.Column) = False Then
+                                    If isShowBusy Then CKG.Cursor = TempCursor
                                     IsNowSetingFocus = False
                                     Throw New InvalidAccessException(CKG.ResMan.GetString("Err033"))
                                 End If
@@ -1143,6 +1145,7 @@ Namespace Infrastructure
                         For i = SFMnewRow1 To SFMnewRow2
                             If 0 <= i Then
                                 If CKG.DicCanFocus.GetValue(i, -1, CellKind.Row) = False Then
+                                    If isShowBusy Then CKG.Cursor = TempCursor
                                     IsNowSetingFocus = False
                                     Throw New InvalidAccessException(CKG.ResMan.GetString("Err033"))
                                 End If
@@ -1580,7 +1583,7 @@ Namespace Infrastructure
                 Dim CutCopyDRR As Rectangle
 
                 CalcFocusArea(CutCopyData.CutCopyArea, CutCopyCellPos, CutCopyMainRowPos, CutCopyMainColPos, CutCopyFrameShow)
-                CKG_Drawing.DrawFocusRect(CutCopyCellPos, CutCopyFrameShow, Color.Red, CutCopyDRR, RectLineWidthA, FillA)
+                CKG_Drawing.DrawFocusRect(CutCopyCellPos, CutCopyFrameShow, CutCopyFlameColorA, CutCopyDRR, RectLineWidthA, FillA)
             End If
 
             DrawEditer()
@@ -3429,12 +3432,11 @@ Namespace Infrastructure
             Dim Ret As Boolean = False
             Dim j, c As Integer
 
-            ' Focus is checked on the cell in the current main row, while RightNextCol checks the
-            ' whole column.
+            ' Focus is checked on the whole column, as in RightNextCol.
             c = Col - 1
             For j = Col - 1 To CKG.DicGrid.FixedCols Step -1
                 If CKG.DicVisible.GetValue(-1, j, CellKind.Column) AndAlso _
-                        CKG.DicCanFocus.GetValue(Row, j, CellKind.Cell) Then
+                        CKG.DicCanFocus.GetValue(-1, j, CellKind.Column) Then
 
                     c = j
                     Ret = True
