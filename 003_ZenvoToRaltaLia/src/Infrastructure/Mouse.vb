@@ -79,7 +79,7 @@ Namespace Infrastructure
             JB = -1
             IB = -1
 
-            MousePosition = CKG.PointToClient(System.Windows.Forms.Control.MousePosition)
+            MousePosition = CKG.PointToClient(MousePosition)
 
             ' Drawn rows are scanned in order and the first match wins. The pixel at
             ' LocationPlusSize still belongs to that row.
