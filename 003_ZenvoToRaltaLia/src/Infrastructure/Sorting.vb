@@ -623,6 +623,7 @@ Namespace Infrastructure
   ''' memIconSizeA hold what to put back there.
   ''' </summary>
   Private memIconRC(1) As Integer
+  Private memIconSet As Boolean
 
   Friend Sub MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
    ' Puts back the icon that the last click replaced with an arrow before anything else, so at
@@ -676,6 +677,7 @@ Namespace Infrastructure
        memIconRC(1) = LastSorts(0).Key
        memIconA = CKG.ValuesA.Icon(0, LastSorts(0).Key)
        memIconSizeA = CKG.Cell(0, LastSorts(0).Key).IconSize
+       memIconSet = True
        CKG.DicIconSize.Edit(0, LastSorts(0).Key, CellKind.Cell, IconSizes.FixOriginSize)
        If LastSorts(0).SortOrder = SortOrder.Ascending Then
         CKG.ValuesA.Icon(0, LastSorts(0).Key) = My.Resources.Resources.ARWUP
@@ -735,6 +737,7 @@ Namespace Infrastructure
        memIconRC(0) = LastSorts(0).Key
        memIconA = CKG.ValuesA.Icon(LastSorts(0).Key, 0)
        memIconSizeA = CKG.Cell(LastSorts(0).Key, 0).IconSize
+       memIconSet = True
        If LastSorts(0).SortOrder = SortOrder.Ascending Then
         ' A left arrow means ascending and a right arrow means descending.
         CKG.ValuesA.Icon(LastSorts(0).Key, 0) = My.Resources.Resources.ARWL
@@ -755,6 +758,9 @@ Namespace Infrastructure
   End Sub
 
   Private Sub ReIcon()
+   If Not memIconSet Then
+    Exit Sub
+   End If
    ' Any exception from the restore is caught and ignored, so MouseDown always goes on.
    Try
     CKG.ValuesA.Icon(memIconRC(0), memIconRC(1)) = memIconA
@@ -763,6 +769,7 @@ Namespace Infrastructure
    End Try
 
    memIconA = Nothing
+   memIconSet = False
   End Sub
 #End Region
 
