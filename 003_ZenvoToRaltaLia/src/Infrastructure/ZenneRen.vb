@@ -358,13 +358,13 @@ Namespace Infrastructure
             Do
                 If order = SortOrder.Ascending Then
                     If sortType = SortType.ByNumber Then
-                        ' Numeric keys are compared after CLng, so fractions are rounded first;
-                        ' 1.2 and 1.4 sort as equal.
-                        While CLng(arrayObj(key, leftPos)) < CLng(pivot(key))
+                        ' Numeric keys are compared as Double, so fractions keep their order;
+                        ' 1.2 sorts before 1.4.
+                        While CDbl(arrayObj(key, leftPos)) < CDbl(pivot(key))
                             leftPos = leftPos + 1
                         End While
 
-                        While CLng(arrayObj(key, rightPos)) > CLng(pivot(key))
+                        While CDbl(arrayObj(key, rightPos)) > CDbl(pivot(key))
                             rightPos = rightPos - 1
                         End While
                     Else
@@ -378,11 +378,11 @@ Namespace Infrastructure
                     End If
                 Else
                     If sortType = SortType.ByNumber Then
-                        While CLng(arrayObj(key, leftPos)) > CLng(pivot(key))
+                        While CDbl(arrayObj(key, leftPos)) > CDbl(pivot(key))
                             leftPos = leftPos + 1
                         End While
 
-                        While CLng(arrayObj(key, rightPos)) < CLng(pivot(key))
+                        While CDbl(arrayObj(key, rightPos)) < CDbl(pivot(key))
                             rightPos = rightPos - 1
                         End While
                     Else
@@ -674,10 +674,10 @@ Namespace Infrastructure
         End Function
 
         Friend Function ToBytes(ByVal OriginString As String, ByVal codePage As Integer) As Byte()
-            ' If GetEncoding fails, encode stays Nothing, the GetBytes error is resumed past, and
-            ' the function returns Nothing.
+            ' If GetEncoding fails, encode stays Encoding.Default, so the string is encoded with
+            ' the system ANSI code page instead.
             On Error Resume Next
-            Dim encode As Encoding
+            Dim encode As Encoding = Encoding.Default
 
             encode = Encoding.GetEncoding(codePage)
             Return encode.GetBytes(OriginString)
@@ -791,6 +791,7 @@ Namespace Infrastructure
                         Return Math.Ceiling(value * tempDouble) / tempDouble
                     End If
                 Case RoundingMethods.Up
+                    If Math.Round(value * tempDouble) / tempDouble = value Then Return value
                     If 0 < value Then
                         ' Up with 2 places: 2.341 becomes 2.35, and -2.341 becomes -2.35.
                         Return Math.Ceiling(value * tempDouble) / tempDouble
