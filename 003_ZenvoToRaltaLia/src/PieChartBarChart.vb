@@ -643,7 +643,7 @@ Public Class BarChart
                     ' rounded per bar. Width 300, range 80 and value 25 give 93.75, stored as
                     ' 94. Because each bar is rounded separately, the stack can miss the far
                     ' edge by a pixel or so.
-                    VarRectangles(Value).Width = CType(Size.Width / VarMaximum * VarElements(Value).Value, Integer)
+                    VarRectangles(Value).Width = If(VarMaximum = 0, 0, CType(Size.Width / VarMaximum * VarElements(Value).Value, Integer))
                     VarRectangles(Value).Height = Size.Height
                     VarRectangles(Value).Y = MarginsA.Top
                     Select Case Direction
@@ -666,7 +666,7 @@ Public Class BarChart
                             End If
                     End Select
                 Case HV.Vertical
-                    VarRectangles(Value).Height = CType(Size.Height / VarMaximum * VarElements(Value).Value, Integer)
+                    VarRectangles(Value).Height = If(VarMaximum = 0, 0, CType(Size.Height / VarMaximum * VarElements(Value).Value, Integer))
                     VarRectangles(Value).Width = Size.Width
                     VarRectangles(Value).X = MarginsA.Left
                     Select Case Direction
