@@ -106,7 +106,7 @@ Partial Public Class RaltaLia
         Dim HV As HV
         Select Case sender.GetType.Name
             ' Leaving the vertical bar also hides the label tip.
-            Case "VScrollBar" : LabelTip.Hide()
+            Case "VScrollBar" : HV = HV.Vertical : LabelTip.Hide()
             Case "HScrollBar" : HV = HV.Horizontal
         End Select
         ' Unlike MouseEnter, the host is told before MouseA runs, and MouseA gets no HV.
