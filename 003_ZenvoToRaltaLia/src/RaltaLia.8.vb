@@ -301,6 +301,7 @@ Partial Public Class RaltaLia
                         TextBoxEditer.Text = TextBoxEditer.Text.Insert(SelectionStart, AppendText)
                         TextBoxEditer.SelectionStart = SelectionStart + AppendText.Length
                     End If
+                    e.SuppressKeyPress = True
             End Select
         ElseIf e.KeyCode = Keys.Return AndAlso Not Cell(Focusing.Row, Focusing.Col).MultiLine Then
             ' Return in a single-line cell goes to Focusing.KeyDown, while a MultiLine cell keeps
