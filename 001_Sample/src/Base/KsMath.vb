@@ -122,6 +122,7 @@ Friend Class KsMath
         Select Case roundingMethod
             Case RoundingMethods.Up
                 ' Away from zero: 1.231 at 2 digits gives 1.24, and -1.231 gives -1.24.
+                If Math.Round(value * calcValue) / calcValue = value Then Return value
                 If value > 0 Then
                     roundingValue = Math.Ceiling(value * calcValue) / calcValue
                 Else
