@@ -192,6 +192,23 @@ Public Class DataSampleTests
     End Sub
 
     <Fact>
+    Public Sub ExpressionsGiveTheSameNumbersWhereTheDecimalSeparatorIsAComma()
+        Dim old = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Dim g = NewGrid(5, 3)
+            For Each t In {({"pi*2", 2 * Math.PI}), ({"sqrt(pi)+1.5", Math.Sqrt(Math.PI) + 1.5})}
+                g.Values.Expression(3, 1) = CStr(t(0))
+                g.Draw()
+                Assert.Equal(CDbl(t(1)), CDbl(g.Values.ValueString(3, 1)), 6)
+            Next
+            g.FindForm.Close()
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = old
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ChartsGiveEachElementItsShareOfTheImage()
         Dim pie As New PieChart With {.Size = New Size(100, 100), .FrameColor = Color.Empty}
         pie.Elements = {New PieChart.PieChartElement With {.Value = 1, .PieColor = Color.Red}, New PieChart.PieChartElement With {.Value = -5, .PieColor = Color.Green},
@@ -208,6 +225,10 @@ Public Class DataSampleTests
         img = CType(bars.DrawImage, Bitmap)
         Assert.Equal({Color.Red, Color.Red, Color.Blue, Color.Black}.Select(Function(c) c.ToArgb), {99, 80, 79, 0}.Select(Function(y) img.GetPixel(5, y).ToArgb))
         Assert.Equal({20, 30, 50}, {Color.Red, Color.Blue, Color.Black}.Select(Function(c) Count(img, New Rectangle(5, 0, 1, 100), c)))
+        ' With Minimum equal to Maximum there is no range, and no bar.
+        bars.Minimum = 100
+        img = CType(bars.DrawImage, Bitmap)
+        Assert.Equal(0, Count(img, New Rectangle(5, 0, 1, 100), Color.Red))
     End Sub
 
     <Fact>

@@ -268,6 +268,19 @@ Public Class GridUseTests
     End Sub
 
     <Fact>
+    Public Sub ColumnFocusStepsLeftOverAColumnThatRefusesFocusAsAWhole()
+        Dim g = NewGrid(6, 5)
+        g.Focusing.FocusingMethod = FocusingMethods.ByCol
+        g.Col(2).CanFocus = False
+        g.Cell(0, 2).CanFocus = True
+        g.Draw()
+        g.Focusing.SetFocus(0, 3, 5, 3)
+        Key(KeyBox(g), Keys.Left)
+        Assert.Equal(1, g.Focusing.Col)
+        g.FindForm.Close()
+    End Sub
+
+    <Fact>
     Public Sub TheMouseResizesSelectsAndScrolls()
         DoubleClickMenuRow(11)
         Dim g = Forms.sample11.RaltaLia1, log As New List(Of String)
@@ -297,6 +310,16 @@ Public Class GridUseTests
     End Sub
 
     <Fact>
+    Public Sub TheCellUnderAGivenPointIsFoundWhereverThePointerIs()
+        Dim g = NewGrid(10, 5), r, c As Integer
+        g.Draw()
+        Mouse(g, "OnMouseMove", Mid(g, 5, 3))
+        g.Mouse.IndexFromMousePosition(g.PointToScreen(Mid(g, 2, 1)), r, c)
+        Assert.Equal({2, 1}, {r, c})
+        g.FindForm.Close()
+    End Sub
+
+    <Fact>
     Public Sub DraggingABorderPastTheCellsOwnEdgeHidesItAndNarrowsTheOneBefore()
         Dim g = NewGrid(6, 4)
         g.Draw()
@@ -320,6 +343,19 @@ Public Class GridUseTests
     End Sub
 
     <Fact>
+    Public Sub APageRightOnTheScrollBarStartsAtTheLastColumnSeenPastHiddenOnes()
+        Dim g = NewGrid(10, 40)
+        For c = 2 To 5
+            g.Col(c).Visible = False
+        Next
+        g.Draw()
+        Dim right = g.Drawing.RightCol
+        Scroll(g.Controls("HScrollBar1"), ScrollEventType.LargeIncrement)
+        Assert.Equal(right - 1, g.LeftCol)
+        g.FindForm.Close()
+    End Sub
+
+    <Fact>
     Public Sub AddingAndDeletingRowsAndColsKeepsEachCellsSettingsTogether()
         Dim g = NewGrid(12, 6)
         With g.Cell(5, 1)
@@ -332,6 +368,24 @@ Public Class GridUseTests
         g.Row(0, 1).Remove()
         g.Col(0).Remove()
         Assert.Equal({"v", "False", "True", "1"}, {g.Cell(5, 1).Value, g.Cell(5, 1).CanFocus.ToString, g.Cell(7, 2).CanFocus.ToString, g.Cell(8, 2).MergeDown.ToString})
+        g.FindForm.Close()
+    End Sub
+
+    <Fact>
+    Public Sub RowsAndColsAddedBackAfterARemoveHoldNoOldSettings()
+        Dim g = NewGrid(4, 3), tile = WallPaperPositions.Tile
+        Dim before = g.Cell(0, 0).WallPaperPosition
+        g.Cell(3, 1).CanFocus = False
+        g.Cell(3, 1).WallPaperPosition = tile
+        g.Row(3).CanFocus = False
+        g.Row(3).Remove()
+        g.Rows = 4
+        Assert.Equal({"True", "True", before.ToString}, {g.Cell(3, 1).CanFocus.ToString, g.Row(3).CanFocus.ToString, g.Cell(3, 1).WallPaperPosition.ToString})
+        g.Cell(0, 1, 3, 2).CanFocus = False
+        g.Col(1).Remove()
+        Assert.False(g.Cell(1, 1).CanFocus)
+        g.Cols = 3
+        Assert.True(g.Cell(1, 2).CanFocus)
         g.FindForm.Close()
     End Sub
 

@@ -156,6 +156,18 @@ Public Class Sample11_15Tests
     End Sub
 
     <Fact>
+    Public Sub APressOnTheGridBeforeAnySortKeepsTheCornerIcon()
+        Dim g = NewGrid(10, 5)
+        g.Cell(0, 0).Icon = SystemIcons.Information
+        g.Draw()
+        Dim p = g.Cell(4, 3).InnerRect.Location - New Size(g.Left - 5, g.Top - 5)
+        Cursor.Position = g.PointToScreen(p)
+        Raise(g, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, p.X, p.Y, 0))
+        Assert.NotNull(g.Cell(0, 0).Icon)
+        g.FindForm.Close()
+    End Sub
+
+    <Fact>
     Public Sub CsvKeepsCommasAndQuotesAndRefusesCellsHoldingTheSeparator()
         Dim g = NewGrid(2, 3)
         g.Values.ValueString(0, 0) = "a,b"
