@@ -2,7 +2,7 @@ Imports System.Reflection
 Imports ZenvoTo.RaltaLia
 
 ''' <summary>
-''' J17: the samples' grids used directly, with mouse and key messages raised where the grid takes
+''' The samples' grids used directly, with mouse and key messages raised where the grid takes
 ''' them (the pointer really moved there, the hidden key box, the editors).
 ''' </summary>
 Public Class GridUseTests

@@ -3,7 +3,7 @@ Imports System.Diagnostics
 Imports ZenvoTo.RaltaLia
 
 ''' <summary>
-''' Issue 7: the documents that samples 07 and 13 hand to their print previews, printed with the
+''' The documents that samples 07 and 13 hand to their print previews, printed with the
 ''' preview's controller (the modal dialogs themselves stay closed), the printer, and the grid
 ''' drawn onto a caller's Graphics.
 ''' </summary>

@@ -3,7 +3,7 @@ Imports System.IO
 Imports ZenvoTo.RaltaLia
 
 ''' <summary>
-''' Issue 11: samples 11, 15 and 16 as the menu opens them (sorting by a header click, the add-in,
+''' Samples 11, 15 and 16 as the menu opens them (sorting by a header click, the add-in,
 ''' CSV, array, widths and heights written and read back, the picture on the Desktop), then the
 ''' sorting, CSV, width and add-in rules they rest on.
 ''' </summary>
