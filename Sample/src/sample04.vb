@@ -11,7 +11,7 @@ Public Class sample04
         Me.Hide()
     End Sub
 
-    Private Sub sample03_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub sample04_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Dim s As New System.Text.StringBuilder
         Dim Row As Integer
         Dim Col As Integer

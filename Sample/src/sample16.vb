@@ -12,7 +12,7 @@ Public Class sample16
         Me.Hide()
     End Sub
 
-    Private Sub sample15_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub sample16_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim oSb As New System.Text.StringBuilder
 
         LinkLabel1.Text = Class1.LinkAddress
