@@ -4032,7 +4032,7 @@ Namespace Infrastructure
                             Next
 
                             '移動する量が全行分でない時
-                            If i = CKG.DicGrid.TopRow Then i = CKG.ZenneRen.PreviewVisibleRow(i)
+                            If i = CKG.DicGrid.TopRow Then i = CKG.ZenneRen.PreviousVisibleRow(i)
 
                             CKG.DicGrid.TopRow = i
                             CKG_Drawing.Draw()

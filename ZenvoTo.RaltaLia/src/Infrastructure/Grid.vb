@@ -241,7 +241,7 @@ Namespace Infrastructure
                 EventArgsS.NewColA = LeftColA
 
                 ' Past the end, the value is clamped to the last row (but not into the frozen
-                ' area), and if that row is hidden, PreviewVisibleRow searches backward. Within
+                ' area), and if that row is hidden, PreviousVisibleRow searches backward. Within
                 ' range, the value is raised to FixedRowsA, and NextVisibleRow searches forward
                 ' from a hidden row. If the row found is still not visible, TopRowA keeps its old
                 ' value.
@@ -253,7 +253,7 @@ Namespace Infrastructure
                     If CKG.DicVisible.GetValue(value, -1, CellKind.Row) Then
                         TopRowA = value
                     Else
-                        value = CkgKsFunc.PreviewVisibleRow(value)
+                        value = CkgKsFunc.PreviousVisibleRow(value)
                         If CKG.DicVisible.GetValue(value, -1, CellKind.Row) Then
                             TopRowA = value
                         End If
@@ -295,7 +295,7 @@ Namespace Infrastructure
                 EventArgsS.NewRowA = TopRowA
 
                 ' Same clamping and visibility search as TopRow, for columns, using
-                ' PreviewVisibleCol and NextVisibleCol.
+                ' PreviousVisibleCol and NextVisibleCol.
                 If value >= ColsA Then
                     value = ColsA - 1
                     If value < FixedColsA Then
@@ -304,7 +304,7 @@ Namespace Infrastructure
                     If CKG.DicVisible.GetValue(-1, value, CellKind.Column) Then
                         LeftColA = value
                     Else
-                        value = CkgKsFunc.PreviewVisibleCol(value)
+                        value = CkgKsFunc.PreviousVisibleCol(value)
                         If CKG.DicVisible.GetValue(-1, value, CellKind.Column) Then
                             LeftColA = value
                         End If

@@ -679,7 +679,7 @@ ErrorCatch:
                 Else
                     TopRow = CKG.DicGrid.TopRow
                     For I = 1 To MouseWheelSpeedA
-                        TopRow = CKG.ZenneRen.PreviewVisibleRow(TopRow)
+                        TopRow = CKG.ZenneRen.PreviousVisibleRow(TopRow)
                     Next
                 End If
 
@@ -709,7 +709,7 @@ ErrorCatch:
                     ' Scrolling up stops at FixedRows, and the timer is turned off there.
                     If CKG.DicGrid.TopRow > CKG.DicGrid.FixedRows Then
 
-                        CKG.DicGrid.TopRow = CKG.ZenneRen.PreviewVisibleRow(CKG.DicGrid.TopRow)
+                        CKG.DicGrid.TopRow = CKG.ZenneRen.PreviousVisibleRow(CKG.DicGrid.TopRow)
 
                         CKG.DrawingA.Draw()
                         CKG.MouseA.DragA.EndRowIndexA = CKG.DicGrid.TopRow
@@ -743,7 +743,7 @@ ErrorCatch:
                     ' Scrolling left stops at FixedCols.
                     If CKG.DicGrid.LeftCol > CKG.DicGrid.FixedCols Then
 
-                        CKG.DicGrid.LeftCol = CKG.ZenneRen.PreviewVisibleCol(CKG.DicGrid.LeftCol)
+                        CKG.DicGrid.LeftCol = CKG.ZenneRen.PreviousVisibleCol(CKG.DicGrid.LeftCol)
 
                         CKG.DrawingA.Draw()
                         CKG.MouseA.DragA.EndColIndexA = CKG.DicGrid.LeftCol

@@ -606,7 +606,7 @@ Namespace Infrastructure
             Loop
         End Function
 
-        Friend Function PreviewVisibleRow(ByVal row As Integer) As Integer
+        Friend Function PreviousVisibleRow(ByVal row As Integer) As Integer
             Dim pos As Integer = row
 
             Do
@@ -628,7 +628,7 @@ Namespace Infrastructure
             Loop
         End Function
 
-        Friend Function PreviewVisibleCol(ByVal col As Integer) As Integer
+        Friend Function PreviousVisibleCol(ByVal col As Integer) As Integer
             Dim pos As Integer = col
 
             Do
