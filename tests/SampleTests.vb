@@ -28,7 +28,7 @@ Public Class SampleTests
             ' Load sets the size, the title and the link; Mono's font scaling may widen the form afterwards.
             Assert.Equal(684, f.Height)
             Assert.Equal(f.Name & " - RaltaLia コントロール", f.Text)
-            Assert.Equal(Sample.Class1.LinkAddress, f.Controls("LinkLabel1").Text)
+            Assert.Equal(Sample.SampleCommon.LinkAddress, f.Controls("LinkLabel1").Text)
             If n = 1 Then f.Hide() : Forms.sample02.Show() : Continue For
             f.Close()
             Assert.True(Forms.sample02.Visible, f.Name)

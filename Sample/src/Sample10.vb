@@ -11,7 +11,7 @@ Public Class Sample10
     End Sub
 
     Private Sub Sample10_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Me.LinkLabel1.Text = Class1.LinkAddress()
+        Me.LinkLabel1.Text = SampleCommon.LinkAddress()
         Me.Icon = New System.Drawing.Icon(My.Application.Info.DirectoryPath + "\RaltaLiaIcon.ico")
         Me.Height = 684
         Me.Width = 912
@@ -30,7 +30,7 @@ Public Class Sample10
 
     Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
         LinkLabel1.LinkVisited = True
-        System.Diagnostics.Process.Start(Class1.LinkAddress())
+        System.Diagnostics.Process.Start(SampleCommon.LinkAddress())
     End Sub
 
     Private Sub ButtonClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonClose.Click

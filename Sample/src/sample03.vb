@@ -18,7 +18,7 @@ Public Class sample03
     Private Sub sample03_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Dim s As New System.Text.StringBuilder
 
-        LinkLabel1.Text = Class1.LinkAddress()
+        LinkLabel1.Text = SampleCommon.LinkAddress()
         ' The icon file must sit beside the executable, because the Icon constructor throws when
         ' the path does not exist.
         Me.Icon = New System.Drawing.Icon(My.Application.Info.DirectoryPath + "\RaltaLiaIcon.ico")
@@ -37,8 +37,8 @@ Public Class sample03
         s.AppendLine("DefaultCellは、設定の無いセルの初期プロパティーを設定します。")
         s.AppendLine("")
         s.AppendLine("このフォームでは、")
-        s.AppendLine(Class1.FewSpace() + "DefaultCell")
-        s.AppendLine(Class1.FewSpace() + "セルの表示方法")
+        s.AppendLine(SampleCommon.FewSpace() + "DefaultCell")
+        s.AppendLine(SampleCommon.FewSpace() + "セルの表示方法")
         s.AppendLine("等の設定が、行われています。")
         Label1.Text = s.ToString
 
@@ -46,7 +46,7 @@ Public Class sample03
         Button2.Text = "Rise"
         Button3.Text = "Sunken"
 
-        Call KnownColor()
+        Call ListKnownColors()
     End Sub
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
@@ -77,7 +77,7 @@ Public Class sample03
     ''' its name in the odd one. Index i goes to row i mod 35 in pair i \ 35, so i = 40 lands in row
     ''' 5, columns 2 and 3.
     ''' </summary>
-    Private Sub KnownColor()
+    Private Sub ListKnownColors()
         Dim colorValues As Array = [Enum].GetValues(GetType(System.Drawing.KnownColor))
 
         Dim kcList(colorValues.Length - 1) As System.Drawing.KnownColor
@@ -135,7 +135,7 @@ Public Class sample03
 
     Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
         LinkLabel1.LinkVisited = True
-        System.Diagnostics.Process.Start(Class1.LinkAddress())
+        System.Diagnostics.Process.Start(SampleCommon.LinkAddress())
     End Sub
 
     Private Sub Me_Resize(sender As Object, e As EventArgs) Handles Me.Resize

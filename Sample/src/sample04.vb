@@ -16,7 +16,7 @@ Public Class sample04
         Dim Row As Integer
         Dim Col As Integer
 
-        LinkLabel1.Text = Class1.LinkAddress()
+        LinkLabel1.Text = SampleCommon.LinkAddress()
         Me.Icon = New System.Drawing.Icon(My.Application.Info.DirectoryPath & "\RaltaLiaIcon.ico")
         Me.Height = 684
         Me.Width = 912
@@ -30,9 +30,9 @@ Public Class sample04
         s.AppendLine("セルのフレームの幅が、0の時は、マージされているように見えますが、わかり易いように、背景色を交互に設定しました。")
         s.AppendLine("")
         s.AppendLine("このフォームでは、")
-        s.AppendLine(Class1.FewSpace() & "幅")
-        s.AppendLine(Class1.FewSpace() & "色")
-        s.AppendLine(Class1.FewSpace() & "CompoundArray")
+        s.AppendLine(SampleCommon.FewSpace() & "幅")
+        s.AppendLine(SampleCommon.FewSpace() & "色")
+        s.AppendLine(SampleCommon.FewSpace() & "CompoundArray")
         s.AppendLine("等の設定が、行われています。")
         Label1.Text = s.ToString
 
@@ -117,7 +117,7 @@ Public Class sample04
 
     Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
         LinkLabel1.LinkVisited = True
-        System.Diagnostics.Process.Start(Class1.LinkAddress())
+        System.Diagnostics.Process.Start(SampleCommon.LinkAddress())
     End Sub
 
     Private Sub Me_Resize(sender As Object, e As EventArgs) Handles Me.Resize

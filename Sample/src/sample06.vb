@@ -19,7 +19,7 @@ Public Class sample06
     Private Sub sample06_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim sb As New StringBuilder
         '上------------------------------------------------------------
-        Me.LinkLabel1.Text = Class1.LinkAddress()
+        Me.LinkLabel1.Text = SampleCommon.LinkAddress()
         Me.Icon = New System.Drawing.Icon(My.Application.Info.DirectoryPath + "\RaltaLiaIcon.ico")
         Me.Height = 684
         Me.Width = 912
@@ -31,11 +31,11 @@ Public Class sample06
         sb.AppendLine("デバッグでは、動きが遅いですが、コンパイルすれば問題ありません。")
         sb.AppendLine("")
         sb.AppendLine("このフォームでは、")
-        sb.AppendLine(Class1.FewSpace() + "Microsoft.Jet.OLEDB.4.0のMDBを使用しています。")
+        sb.AppendLine(SampleCommon.FewSpace() + "Microsoft.Jet.OLEDB.4.0のMDBを使用しています。")
         sb.AppendLine("")
-        sb.AppendLine(Class1.FewSpace() + "64bitWindowsでは、Microsoft.ACE.OLEDB.12.0をインストールして下さい。")
+        sb.AppendLine(SampleCommon.FewSpace() + "64bitWindowsでは、Microsoft.ACE.OLEDB.12.0をインストールして下さい。")
         sb.AppendLine("")
-        sb.AppendLine(Class1.FewSpace() + "PostgreSQLには、Npgsqlが便利です。")
+        sb.AppendLine(SampleCommon.FewSpace() + "PostgreSQLには、Npgsqlが便利です。")
         Me.Label1.Text = sb.ToString()
         '下------------------------------------------------------------
 
@@ -187,7 +187,7 @@ Public Class sample06
     Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
         LinkLabel1.LinkVisited = True
         ' ブラウザを開く
-        System.Diagnostics.Process.Start(Class1.LinkAddress())
+        System.Diagnostics.Process.Start(SampleCommon.LinkAddress())
     End Sub
 
     Private Sub ButtonClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonClose.Click

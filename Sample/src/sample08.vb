@@ -11,7 +11,7 @@ Public Class sample08
 
     Private Sub sample08_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         Dim mySb As New System.Text.StringBuilder
-        Me.LinkLabel1.Text = Class1.LinkAddress()
+        Me.LinkLabel1.Text = SampleCommon.LinkAddress()
 
         'Icon
         Me.Icon = New System.Drawing.Icon(My.Application.Info.DirectoryPath & "\RaltaLiaIcon.ico")
@@ -31,12 +31,12 @@ Public Class sample08
         mySb.AppendLine("")
         mySb.AppendLine("このフォームでは、RaltaLia の色々な入力方法を紹介します。")
         mySb.AppendLine("")
-        mySb.AppendLine(Class1.FewSpace() & "Textbox スタイル")
-        mySb.AppendLine(Class1.FewSpace() & "BarChart スタイル")
-        mySb.AppendLine(Class1.FewSpace() & "CheckBox スタイル")
-        mySb.AppendLine(Class1.FewSpace() & "DropDown スタイル")
-        mySb.AppendLine(Class1.FewSpace() & "DropDownList スタイル")
-        mySb.AppendLine(Class1.FewSpace() & "Icon スタイル")
+        mySb.AppendLine(SampleCommon.FewSpace() & "Textbox スタイル")
+        mySb.AppendLine(SampleCommon.FewSpace() & "BarChart スタイル")
+        mySb.AppendLine(SampleCommon.FewSpace() & "CheckBox スタイル")
+        mySb.AppendLine(SampleCommon.FewSpace() & "DropDown スタイル")
+        mySb.AppendLine(SampleCommon.FewSpace() & "DropDownList スタイル")
+        mySb.AppendLine(SampleCommon.FewSpace() & "Icon スタイル")
         mySb.AppendLine("")
         mySb.AppendLine("等の設定が、行われています。")
         mySb.AppendLine("")
@@ -210,7 +210,7 @@ Public Class sample08
 
     Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
         Me.LinkLabel1.LinkVisited = True
-        System.Diagnostics.Process.Start(Class1.LinkAddress())
+        System.Diagnostics.Process.Start(SampleCommon.LinkAddress())
     End Sub
 
     Private Sub ButtonClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonClose.Click

@@ -21,7 +21,7 @@ Public Class sample09
         '
         'リンク
         '
-        Me.LinkLabel1.Text = Class1.LinkAddress()
+        Me.LinkLabel1.Text = SampleCommon.LinkAddress()
 
         '
         'アイコン設定
@@ -51,8 +51,8 @@ Public Class sample09
         SText.AppendLine("")
         SText.AppendLine("Sample08で、紹介した、グラフとは違うものです。")
         SText.AppendLine("")
-        SText.AppendLine(Class1.FewSpace + "円グラフ (PieChartクラス)")
-        SText.AppendLine(Class1.FewSpace + "棒グラフ (BarChartクラス)")
+        SText.AppendLine(SampleCommon.FewSpace + "円グラフ (PieChartクラス)")
+        SText.AppendLine(SampleCommon.FewSpace + "棒グラフ (BarChartクラス)")
         SText.AppendLine("")
         SText.AppendLine("等の設定が、行われています。")
 
@@ -344,7 +344,7 @@ Public Class sample09
 
     Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
         Me.LinkLabel1.LinkVisited = True
-        System.Diagnostics.Process.Start(Class1.LinkAddress)
+        System.Diagnostics.Process.Start(SampleCommon.LinkAddress)
     End Sub
 
     Private Sub ButtonClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonClose.Click

@@ -24,7 +24,7 @@ Public Class sample12
         '----------------------------------------------------------------------
         Dim ss As New System.Text.StringBuilder
 
-        LinkLabel1.Text = Class1.LinkAddress
+        LinkLabel1.Text = SampleCommon.LinkAddress
 
         'アイコン
         Me.Icon = New Icon(My.Application.Info.DirectoryPath & "\RaltaLiaIcon.ico")
@@ -174,7 +174,7 @@ Public Class sample12
         '  LinkLabel1_LinkClicked 宣言で使用
         '------------------------------------------------------------------------
         LinkLabel1.LinkVisited = True
-        System.Diagnostics.Process.Start(Class1.LinkAddress)
+        System.Diagnostics.Process.Start(SampleCommon.LinkAddress)
     End Sub
 
     Private Sub ButtonClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonClose.Click

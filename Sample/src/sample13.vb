@@ -23,7 +23,7 @@ Public Class sample13
         '----------------------------------------------------------------------
         Dim ss As New System.Text.StringBuilder
 
-        LinkLabel1.Text = Class1.LinkAddress
+        LinkLabel1.Text = SampleCommon.LinkAddress
 
         'アイコン
         Me.Icon = New Icon(My.Application.Info.DirectoryPath & "\RaltaLiaIcon.ico")
@@ -150,7 +150,7 @@ Public Class sample13
         '  LinkLabel1_LinkClicked 宣言で使用
         '------------------------------------------------------------------------
         LinkLabel1.LinkVisited = True
-        System.Diagnostics.Process.Start(Class1.LinkAddress)
+        System.Diagnostics.Process.Start(SampleCommon.LinkAddress)
     End Sub
 
 End Class

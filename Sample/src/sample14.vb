@@ -25,7 +25,7 @@ Public Class sample14
         'フォーム設定
         '
         Dim label_string As New StringBuilder
-        LinkLabel1.Text = Class1.LinkAddress()
+        LinkLabel1.Text = SampleCommon.LinkAddress()
         ' If the icon file is missing from the application folder, the constructor throws and Load
         ' fails.
         Me.Icon = New Icon(My.Application.Info.DirectoryPath & "\RaltaLiaIcon.ico")
@@ -209,6 +209,6 @@ Public Class sample14
     Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
         LinkLabel1.LinkVisited = True
         ' A URL passed to Process.Start opens in the default browser.
-        System.Diagnostics.Process.Start(Class1.LinkAddress())
+        System.Diagnostics.Process.Start(SampleCommon.LinkAddress())
     End Sub
 End Class

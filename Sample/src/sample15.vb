@@ -20,7 +20,7 @@ Public Class sample15
         Dim stb As New System.Text.StringBuilder
         ' The same address is used for the label text and for the link target, so the two always
         ' match.
-        Me.LinkLabel1.Text = Class1.LinkAddress()                   ' リンクアドレス設定
+        Me.LinkLabel1.Text = SampleCommon.LinkAddress()                   ' リンクアドレス設定
         Me.Icon = New System.Drawing.Icon(My.Application.Info.DirectoryPath & "\RaltaLiaIcon.ico")            ' アイコンを設定
 
         ' The size is set before positioning because TopForCenter and LeftForCenter take the
@@ -80,7 +80,7 @@ Public Class sample15
 
     Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
         Me.LinkLabel1.LinkVisited = True
-        System.Diagnostics.Process.Start(Class1.LinkAddress())
+        System.Diagnostics.Process.Start(SampleCommon.LinkAddress())
     End Sub
 
 

@@ -15,7 +15,7 @@ Public Class sample16
     Private Sub sample16_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim oSb As New System.Text.StringBuilder
 
-        LinkLabel1.Text = Class1.LinkAddress
+        LinkLabel1.Text = SampleCommon.LinkAddress
 
         Me.Icon = New System.Drawing.Icon(My.Application.Info.DirectoryPath & "\RaltaLiaIcon.ico")
 
@@ -79,7 +79,7 @@ Public Class sample16
 
     Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
         LinkLabel1.LinkVisited = True
-        System.Diagnostics.Process.Start(Class1.LinkAddress())
+        System.Diagnostics.Process.Start(SampleCommon.LinkAddress())
     End Sub
 
 End Class

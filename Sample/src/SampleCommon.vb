@@ -2,7 +2,7 @@
 ''' What the sample forms share: the address their links open, the indent of a listed item in
 ''' their descriptions, and the land price table that sample07 shows as sample06 does.
 ''' </summary>
-Module Class1
+Module SampleCommon
 
     Function LinkAddress() As String
         Return "http://www.gridvendor.example/raltalia/"
