@@ -145,37 +145,34 @@ Namespace Infrastructure
             As Single
 
             Dim Contain As Boolean
-            Dim w9999 As Integer = col
-            Dim r9999 As Integer
-            Dim sizeF9999 As SizeF
+            Dim row As Integer
+            Dim textSize As SizeF
             Dim MaxWidth As Single = 0
-            Dim Font9999 As Font
-            Dim SF9999 As StringFormat
-            Dim Value9999 As String
+            Dim cellFont As Font
+            Dim cellValue As String
 
-            For r9999 = 0 To CKG.Rows - 1
+            For row = 0 To CKG.Rows - 1
                 ' Merged cells and hidden cells are skipped, because their text is not laid out
                 ' within this column alone.
-                If Not CKG.DicMerge.GetValue(r9999, w9999).IsMergeOrMerged AndAlso CKG.DicVisible.GetValue(r9999, w9999, CellKind.Cell) Then
-                    Value9999 = CKG.DicValue.GetValue(r9999, w9999)
-                    Font9999 = CKG.DicFont.GetValue(r9999, w9999, CellKind.Cell)
-                    SF9999 = CKG.DicStringFormat.GetValue(r9999, w9999, CellKind.Cell)
+                If Not CKG.DicMerge.GetValue(row, col).IsMergeOrMerged AndAlso CKG.DicVisible.GetValue(row, col, CellKind.Cell) Then
+                    cellValue = CKG.DicValue.GetValue(row, col)
+                    cellFont = CKG.DicFont.GetValue(row, col, CellKind.Cell)
                     ' Measures with the cell font only. The cell string format plays no part in
                     ' the width.
-                    sizeF9999 = BGraphics.MeasureString(Value9999, Font9999)
+                    textSize = BGraphics.MeasureString(cellValue, cellFont)
                     ' Empty values are ignored, so a column holding only empty or skipped cells
                     ' keeps its current width.
-                    If Value9999 <> "" AndAlso MaxWidth < sizeF9999.Width Then
-                        MaxWidth = sizeF9999.Width
+                    If cellValue <> "" AndAlso MaxWidth < textSize.Width Then
+                        MaxWidth = textSize.Width
                         Contain = True
                     End If
                 End If
-            Next r9999
+            Next row
             If Contain Then
                 ' Adds 10 pixels of room to the widest measured text.
                 Return MaxWidth + 10
             End If
-            Return CKG.Col(w9999).Width
+            Return CKG.Col(col).Width
         End Function
         ''' <summary>
         ''' Position and size data for one row or column.
