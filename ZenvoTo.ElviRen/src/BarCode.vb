@@ -237,8 +237,8 @@ Public Class BarCode
             Dim x, y As Integer
             Dim ans As Integer = 0
 
-            For x = CInt(Value.Length - 1) To 0 Step -1
-                If CInt(Value.Length - x) Mod 2 = 1 Then
+            For x = Value.Length - 1 To 0 Step -1
+                If (Value.Length - x) Mod 2 = 1 Then
                     CheckSumBef += CInt(CStr(Value(x)))
                 Else
                     ans += CInt(CStr(Value(x)))

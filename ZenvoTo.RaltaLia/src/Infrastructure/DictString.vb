@@ -145,7 +145,7 @@ Namespace Infrastructure
             DelByDicIndex(key)
             ' The key's bit in the grid's flag map is cleared together with the value, so the two
             ' stay in step.
-            CKG.DicGrid.DeleteBitFLG(key, cellTypeA, CType(BitFlgA, Int64))
+            CKG.DicGrid.DeleteBitFLG(key, cellTypeA, BitFlgA)
         End Sub
 
         Friend Overloads Sub Delete(ByVal row As Int32, ByVal col As Int32, ByVal cellTypeA As CellKind)

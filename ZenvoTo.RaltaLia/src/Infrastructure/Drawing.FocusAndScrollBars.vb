@@ -154,8 +154,8 @@ Partial Public Class Drawing
                 End If
                 ' The bar ends on the frame's Right coordinate. For example, with Right 500 and a
                 ' width of 17, Left is 484 and the bar covers 484..500.
-                If CKG.VScrollBar1.Left <> CInt(DAT_GridFlameStyle.AreaRect.Right - CKG.VScrollBar1.Width + 1) Then
-                    CKG.VScrollBar1.Left = CInt(DAT_GridFlameStyle.AreaRect.Right - CKG.VScrollBar1.Width + 1)
+                If CKG.VScrollBar1.Left <> DAT_GridFlameStyle.AreaRect.Right - CKG.VScrollBar1.Width + 1 Then
+                    CKG.VScrollBar1.Left = DAT_GridFlameStyle.AreaRect.Right - CKG.VScrollBar1.Width + 1
                 End If
                 If DAT_HorizontalScrollVisible Then
                     ' The vertical bar stops above the horizontal bar. For example, with Bottom
@@ -536,7 +536,6 @@ ExitDoPan:
         If MC_AlreadyMerge.GetUpperBound(1) = -1 Then
             Return False
         End If
-        Dim ALreadyMergeA As Boolean = False
         Dim Index As Integer
         ' MC_AlreadyMerge is 2 x N: row 0 holds row indexes and row 1 holds column indexes. An
         ' upper bound of -1 in dimension 1 means it is empty.

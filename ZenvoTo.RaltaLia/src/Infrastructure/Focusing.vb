@@ -3828,7 +3828,6 @@ Namespace Infrastructure
         '/*------------------------------------------------------------------------------------------
         '***KeyDown	キーが押された時に発生します***
         '--------------------------------------------------------------------------------------------*/
-        Private IsChkBox_DropDoun_Flg As Boolean
         Friend Sub KeyDown(ByVal sender As System.Object, ByRef e As System.Windows.Forms.KeyEventArgs)
             If CKG.DrawingA.IsNoCell Then Exit Sub
             ' Drops a KeyDown that arrives while one is still being handled.

@@ -1383,12 +1383,12 @@ ErrorCatch:
                         PenA.DashStyle = LineDashStyleA
                         Select Case Split
                             Case HV.Vertical
-                                GraphicA.DrawLine(PenA, CInt(NewMousePointA.X), CKG.DrawingA.DAT_GridFlameStyle.AreaRect.Top, CInt(NewMousePointA.X), CKG.DrawingA.DAT_GridFlameStyle.AreaRect.Bottom)
-                                GraphicA.DrawLine(PenA, CInt(WCOriginData.MousePoint.X), CKG.DrawingA.DAT_GridFlameStyle.AreaRect.Top, CInt(WCOriginData.MousePoint.X), CKG.DrawingA.DAT_GridFlameStyle.AreaRect.Bottom)
+                                GraphicA.DrawLine(PenA, NewMousePointA.X, CKG.DrawingA.DAT_GridFlameStyle.AreaRect.Top, NewMousePointA.X, CKG.DrawingA.DAT_GridFlameStyle.AreaRect.Bottom)
+                                GraphicA.DrawLine(PenA, WCOriginData.MousePoint.X, CKG.DrawingA.DAT_GridFlameStyle.AreaRect.Top, WCOriginData.MousePoint.X, CKG.DrawingA.DAT_GridFlameStyle.AreaRect.Bottom)
 
                             Case HV.Horizontal
-                                GraphicA.DrawLine(PenA, CKG.DrawingA.DAT_GridFlameStyle.AreaRect.Left, CInt(NewMousePointA.Y), CKG.DrawingA.DAT_GridFlameStyle.AreaRect.Right, CInt(NewMousePointA.Y))
-                                GraphicA.DrawLine(PenA, CKG.DrawingA.DAT_GridFlameStyle.AreaRect.Left, CInt(WCOriginData.MousePoint.Y), CKG.DrawingA.DAT_GridFlameStyle.AreaRect.Right, CInt(WCOriginData.MousePoint.Y))
+                                GraphicA.DrawLine(PenA, CKG.DrawingA.DAT_GridFlameStyle.AreaRect.Left, NewMousePointA.Y, CKG.DrawingA.DAT_GridFlameStyle.AreaRect.Right, NewMousePointA.Y)
+                                GraphicA.DrawLine(PenA, CKG.DrawingA.DAT_GridFlameStyle.AreaRect.Left, WCOriginData.MousePoint.Y, CKG.DrawingA.DAT_GridFlameStyle.AreaRect.Right, WCOriginData.MousePoint.Y)
                         End Select
                         PenA.Dispose()
                         GraphicA.Dispose()
