@@ -40,18 +40,18 @@ Partial Public Class Drawing
         ' BackColorGradient is a bit set: 1 top, 2 left, 4 right, 8 bottom. Each set bit takes a
         ' 3-pixel band off that edge of the value area. For example, a 100x20 rect with 1|2 leaves
         ' X+3, Y+3, 97x17.
-        If (rectStyle.BackColorGradient And 1) <> 0 Then
+        If (rectStyle.BackColorGradient And BackColorGradient.Top) <> 0 Then
             DC_ValueAreaRect.Y = DC_ValueAreaRect.Y + 3
             DC_ValueAreaRect.Height = DC_ValueAreaRect.Height - 3
         End If
-        If (rectStyle.BackColorGradient And 2) <> 0 Then
+        If (rectStyle.BackColorGradient And BackColorGradient.Left) <> 0 Then
             DC_ValueAreaRect.X = DC_ValueAreaRect.X + 3
             DC_ValueAreaRect.Width = DC_ValueAreaRect.Width - 3
         End If
-        If (rectStyle.BackColorGradient And 4) <> 0 Then
+        If (rectStyle.BackColorGradient And BackColorGradient.Right) <> 0 Then
             DC_ValueAreaRect.Width = DC_ValueAreaRect.Width - 3
         End If
-        If (rectStyle.BackColorGradient And 8) <> 0 Then
+        If (rectStyle.BackColorGradient And BackColorGradient.Bottom) <> 0 Then
             DC_ValueAreaRect.Height = DC_ValueAreaRect.Height - 3
         End If
 
@@ -60,7 +60,7 @@ Partial Public Class Drawing
         If DC_ValueAreaRect.Height < 3 Or DC_ValueAreaRect.Width < 3 Then
             DC_ValueAreaRect = rectStyle.AreaRect
         Else
-            If (rectStyle.BackColorGradient And 1) <> 0 Then
+            If (rectStyle.BackColorGradient And BackColorGradient.Top) <> 0 Then
                 DC_GradientLine(0).x1 = rectStyle.AreaRect.Left
                 DC_GradientLine(0).y1 = rectStyle.AreaRect.Top
                 DC_GradientLine(0).x2 = rectStyle.AreaRect.Right - 1
@@ -75,11 +75,11 @@ Partial Public Class Drawing
                 DC_GradientLine(2).y2 = DC_GradientLine(2).y1
                 ' Shortening the inner lines by 1 and 2 pixels next to a left or right bevel
                 ' splits each corner along a diagonal, so no pixel is drawn by two edges.
-                If (rectStyle.BackColorGradient And 2) <> 0 Then
+                If (rectStyle.BackColorGradient And BackColorGradient.Left) <> 0 Then
                     DC_GradientLine(1).x1 += 1
                     DC_GradientLine(2).x1 += 2
                 End If
-                If (rectStyle.BackColorGradient And 4) <> 0 Then
+                If (rectStyle.BackColorGradient And BackColorGradient.Right) <> 0 Then
                     DC_GradientLine(1).x2 -= 1
                     DC_GradientLine(2).x2 -= 2
                 End If
@@ -94,7 +94,7 @@ Partial Public Class Drawing
                        y2:=DC_GradientLine(DC_LoopI).y2)
                 Next '(DC_LoopI)
             End If
-            If (rectStyle.BackColorGradient And 2) <> 0 Then
+            If (rectStyle.BackColorGradient And BackColorGradient.Left) <> 0 Then
                 DC_GradientLine(0).x1 = rectStyle.AreaRect.Left
                 DC_GradientLine(0).y1 = rectStyle.AreaRect.Top
                 DC_GradientLine(0).x2 = DC_GradientLine(0).x1
@@ -109,12 +109,12 @@ Partial Public Class Drawing
                 DC_GradientLine(2).y2 = DC_GradientLine(0).y2
                 ' Left lines start one row lower than the matching top line, continuing the
                 ' diagonal corner split.
-                If (rectStyle.BackColorGradient And 1) <> 0 Then
+                If (rectStyle.BackColorGradient And BackColorGradient.Top) <> 0 Then
                     DC_GradientLine(0).y1 += 1
                     DC_GradientLine(1).y1 += 2
                     DC_GradientLine(2).y1 += 3
                 End If
-                If (rectStyle.BackColorGradient And 8) <> 0 Then
+                If (rectStyle.BackColorGradient And BackColorGradient.Bottom) <> 0 Then
                     DC_GradientLine(0).y2 -= 1
                     DC_GradientLine(1).y2 -= 2
                     DC_GradientLine(2).y2 -= 3
@@ -130,7 +130,7 @@ Partial Public Class Drawing
                        y2:=DC_GradientLine(DC_LoopI).y2)
                 Next '(DC_LoopI)
             End If
-            If (rectStyle.BackColorGradient And 4) <> 0 Then
+            If (rectStyle.BackColorGradient And BackColorGradient.Right) <> 0 Then
                 DC_GradientLine(0).x1 = rectStyle.AreaRect.Right - 3
                 DC_GradientLine(0).y1 = rectStyle.AreaRect.Top
                 DC_GradientLine(0).x2 = DC_GradientLine(0).x1
@@ -143,12 +143,12 @@ Partial Public Class Drawing
                 DC_GradientLine(2).y1 = DC_GradientLine(0).y1
                 DC_GradientLine(2).x2 = DC_GradientLine(2).x1
                 DC_GradientLine(2).y2 = DC_GradientLine(0).y2
-                If (rectStyle.BackColorGradient And 1) <> 0 Then
+                If (rectStyle.BackColorGradient And BackColorGradient.Top) <> 0 Then
                     DC_GradientLine(0).y1 += 3
                     DC_GradientLine(1).y1 += 2
                     DC_GradientLine(2).y1 += 1
                 End If
-                If (rectStyle.BackColorGradient And 8) <> 0 Then
+                If (rectStyle.BackColorGradient And BackColorGradient.Bottom) <> 0 Then
                     DC_GradientLine(0).y2 -= 3
                     DC_GradientLine(1).y2 -= 2
                     DC_GradientLine(2).y2 -= 1
@@ -166,7 +166,7 @@ Partial Public Class Drawing
                        y2:=DC_GradientLine(DC_LoopI).y2)
                 Next '(DC_LoopI)
             End If
-            If (rectStyle.BackColorGradient And 8) <> 0 Then
+            If (rectStyle.BackColorGradient And BackColorGradient.Bottom) <> 0 Then
                 DC_GradientLine(0).x1 = rectStyle.AreaRect.Left
                 DC_GradientLine(0).y1 = rectStyle.AreaRect.Bottom - 3
                 DC_GradientLine(0).x2 = rectStyle.AreaRect.Right - 1
@@ -179,11 +179,11 @@ Partial Public Class Drawing
                 DC_GradientLine(2).y1 = rectStyle.AreaRect.Bottom - 1
                 DC_GradientLine(2).x2 = DC_GradientLine(0).x2
                 DC_GradientLine(2).y2 = DC_GradientLine(2).y1
-                If (rectStyle.BackColorGradient And 2) <> 0 Then
+                If (rectStyle.BackColorGradient And BackColorGradient.Left) <> 0 Then
                     DC_GradientLine(0).x1 += 2
                     DC_GradientLine(1).x1 += 1
                 End If
-                If (rectStyle.BackColorGradient And 4) <> 0 Then
+                If (rectStyle.BackColorGradient And BackColorGradient.Right) <> 0 Then
                     DC_GradientLine(0).x2 -= 2
                     DC_GradientLine(1).x2 -= 1
                 End If

@@ -613,10 +613,10 @@ Namespace Infrastructure
                     ' matches no Case, and DrawLine then uses whatever colour DF_PenShadow last
                     ' had.
                     Select Case OrgMergeAppearance(DF_RowPos, DF_ColPos)
-                        Case 1
+                        Case CellFrameAppearance.Sunken
                             DF_PenShadow.Color = ColorLightnessChange(DF_rectStyle.RightColor, _
                                                                       BrightColorRatioA)
-                        Case 2
+                        Case CellFrameAppearance.Rise
                             DF_PenShadow.Color = ColorLightnessChange(OrgMergeBackColor(DF_RowPos, DF_ColPos), _
                                                                       ShadowColorRatioA)
                     End Select
@@ -656,10 +656,10 @@ Namespace Infrastructure
                         End If
 
                         Select Case OrgMergeAppearance(DF_RowPos, DF_ColPos + 1)
-                            Case 1
+                            Case CellFrameAppearance.Sunken
                                 DF_PenShadow.Color = ColorLightnessChange(DF_rectStyle.RightColor, _
                                                                           ShadowColorRatioA)
-                            Case 2
+                            Case CellFrameAppearance.Rise
                                 DF_PenShadow.Color = ColorLightnessChange(OrgMergeBackColor(DF_RowPos, DF_ColPos + 1), _
                                                                           BrightColorRatioA)
                         End Select
@@ -672,7 +672,7 @@ Namespace Infrastructure
                     ' In the last column there is no neighbour to ask, so this cell's own
                     ' Appearance decides. Only Appearance = 1 draws the outer line, always with
                     ' ShadowColorRatioA.
-                    If DF_rectStyle.Appearance = 1 Then
+                    If DF_rectStyle.Appearance = CellFrameAppearance.Sunken Then
                         DF_ShadowLine.x1 = DF_RightLinePoints.x1 + Math.Ceiling(DF_rectStyle.RightWidth / 2)
                         DF_ShadowLine.x2 = DF_ShadowLine.x1
                         DF_ShadowLine.y1 = DF_RightLinePoints.y1
@@ -719,10 +719,10 @@ Namespace Infrastructure
                                 End If
 
                                 Select Case OrgMergeAppearance(DF_RowPos - 1, DF_ColPos)
-                                    Case 1
+                                    Case CellFrameAppearance.Sunken
                                         DF_PenShadow.Color = ColorLightnessChange(DF_rectStyle.RightColor, _
                                                                                   BrightColorRatioA)
-                                    Case 2
+                                    Case CellFrameAppearance.Rise
                                         DF_PenShadow.Color = ColorLightnessChange(OrgMergeBackColor(DF_RowPos - 1, DF_ColPos), _
                                                                                   ShadowColorRatioA)
                                 End Select
@@ -752,10 +752,10 @@ Namespace Infrastructure
                                 End If
 
                                 Select Case OrgMergeAppearance(DF_RowPos - 1, DF_ColPos + 1)
-                                    Case 1
+                                    Case CellFrameAppearance.Sunken
                                         DF_PenShadow.Color = ColorLightnessChange(DF_rectStyle.RightColor, _
                                                                                   BrightColorRatioA)
-                                    Case 2
+                                    Case CellFrameAppearance.Rise
                                         DF_PenShadow.Color = ColorLightnessChange(OrgMergeBackColor(DF_RowPos - 1, DF_ColPos + 1), _
                                                                                   ShadowColorRatioA)
                                 End Select
@@ -767,7 +767,7 @@ Namespace Infrastructure
                                                    DF_ShadowLine.y2)
                             End If
                         Else
-                            If OrgMergeAppearance(DF_RowPos - 1, DF_ColPos) = 1 Then
+                            If OrgMergeAppearance(DF_RowPos - 1, DF_ColPos) = CellFrameAppearance.Sunken Then
 
                                 DF_ShadowLine.x1 = DF_RightLinePoints.x1
                                 DF_ShadowLine.x2 = DF_RightLinePoints.x1 _
@@ -815,10 +815,10 @@ Namespace Infrastructure
                                 End If
 
                                 Select Case OrgMergeAppearance(DF_RowPos + 1, DF_ColPos)
-                                    Case 1
+                                    Case CellFrameAppearance.Sunken
                                         DF_PenShadow.Color = ColorLightnessChange(DF_rectStyle.RightColor, _
                                                                                   ShadowColorRatioA)
-                                    Case 2
+                                    Case CellFrameAppearance.Rise
                                         DF_PenShadow.Color = ColorLightnessChange(OrgMergeBackColor(DF_RowPos + 1, DF_ColPos), _
                                                                                   BrightColorRatioA)
                                 End Select
@@ -845,10 +845,10 @@ Namespace Infrastructure
                                 End If
 
                                 Select Case OrgMergeAppearance(DF_RowPos + 1, DF_ColPos + 1)
-                                    Case 1
+                                    Case CellFrameAppearance.Sunken
                                         DF_PenShadow.Color = ColorLightnessChange(DF_rectStyle.RightColor, _
                                                                                   ShadowColorRatioA)
-                                    Case 2
+                                    Case CellFrameAppearance.Rise
                                         DF_PenShadow.Color = ColorLightnessChange(OrgMergeBackColor(DF_RowPos + 1, DF_ColPos + 1), _
                                                                                   BrightColorRatioA)
                                 End Select
@@ -858,7 +858,7 @@ Namespace Infrastructure
 
                             End If
                         Else
-                            If OrgMergeAppearance(DF_RowPos + 1, DF_ColPos) = 1 Then
+                            If OrgMergeAppearance(DF_RowPos + 1, DF_ColPos) = CellFrameAppearance.Sunken Then
                                 DF_ShadowLine.x1 = DF_RightLinePoints.x1
                                 DF_ShadowLine.x2 = DF_RightLinePoints.x1 _
                                                    + Math.Ceiling(DF_rectStyle.RightWidth / 2) - 1
@@ -922,10 +922,10 @@ Namespace Infrastructure
                     End If
 
                     Select Case OrgMergeAppearance(DF_RowPos, DF_ColPos)
-                        Case 1
+                        Case CellFrameAppearance.Sunken
                             DF_PenShadow.Color = ColorLightnessChange(DF_rectStyle.BottomColor, _
                                                                       BrightColorRatioA)
-                        Case 2
+                        Case CellFrameAppearance.Rise
                             DF_PenShadow.Color = ColorLightnessChange(OrgMergeBackColor(DF_RowPos, DF_ColPos), _
                                                                       ShadowColorRatioA)
                     End Select
@@ -966,10 +966,10 @@ Namespace Infrastructure
                         End If
 
                         Select Case OrgMergeAppearance(DF_RowPos + 1, DF_ColPos)
-                            Case 1
+                            Case CellFrameAppearance.Sunken
                                 DF_PenShadow.Color = ColorLightnessChange(DF_rectStyle.BottomColor, _
                                                                           ShadowColorRatioA)
-                            Case 2
+                            Case CellFrameAppearance.Rise
                                 DF_PenShadow.Color = ColorLightnessChange(OrgMergeBackColor(DF_RowPos + 1, DF_ColPos), _
                                                                           BrightColorRatioA)
                         End Select
@@ -981,7 +981,7 @@ Namespace Infrastructure
                 Else
                     ' In the last row there is no cell below, so this cell's own Appearance = 1
                     ' draws the outer line with ShadowColorRatioA.
-                    If DF_rectStyle.Appearance = 1 Then
+                    If DF_rectStyle.Appearance = CellFrameAppearance.Sunken Then
                         DF_ShadowLine.x1 = DF_BottomLinePoints.x1
                         DF_ShadowLine.x2 = DF_BottomLinePoints.x2 - DF_DrawLineBugFix
                         DF_ShadowLine.y1 = DF_BottomLinePoints.y1 _
@@ -1028,10 +1028,10 @@ Namespace Infrastructure
                                 End If
 
                                 Select Case OrgMergeAppearance(DF_RowPos, DF_ColPos - 1)
-                                    Case 1
+                                    Case CellFrameAppearance.Sunken
                                         DF_PenShadow.Color = ColorLightnessChange(DF_rectStyle.BottomColor, _
                                                                                   BrightColorRatioA)
-                                    Case 2
+                                    Case CellFrameAppearance.Rise
                                         DF_PenShadow.Color = ColorLightnessChange(OrgMergeBackColor(DF_RowPos, DF_ColPos - 1), _
                                                                                   ShadowColorRatioA)
 
@@ -1059,10 +1059,10 @@ Namespace Infrastructure
                             End If
 
                             Select Case OrgMergeAppearance(DF_RowPos + 1, DF_ColPos - 1)
-                                Case 1
+                                Case CellFrameAppearance.Sunken
                                     DF_PenShadow.Color = ColorLightnessChange(DF_rectStyle.BottomColor, _
                                                                               BrightColorRatioA)
-                                Case 2
+                                Case CellFrameAppearance.Rise
                                     DF_PenShadow.Color = ColorLightnessChange(OrgMergeBackColor(DF_RowPos + 1, DF_ColPos - 1), _
                                                                               ShadowColorRatioA)
                             End Select
@@ -1075,7 +1075,7 @@ Namespace Infrastructure
                     ElseIf DF_ColPos > 0 Then
                         ' In the last row the left neighbour decides instead, and only its style 1
                         ' draws.
-                        If OrgMergeAppearance(DF_RowPos, DF_ColPos - 1) = 1 Then
+                        If OrgMergeAppearance(DF_RowPos, DF_ColPos - 1) = CellFrameAppearance.Sunken Then
 
                             DF_ShadowLine.y1 = DF_BottomLinePoints.y1
                             DF_ShadowLine.y2 = DF_BottomLinePoints.y1 _
@@ -1122,11 +1122,11 @@ Namespace Infrastructure
                                 End If
 
                                 Select Case OrgMergeAppearance(DF_RowPos, DF_ColPos + 1)
-                                    Case 1
+                                    Case CellFrameAppearance.Sunken
                                         DF_PenShadow.Color = ColorLightnessChange(DF_rectStyle.RightColor, _
                                                                                   ShadowColorRatioA)
 
-                                    Case 2
+                                    Case CellFrameAppearance.Rise
                                         DF_PenShadow.Color = ColorLightnessChange(OrgMergeBackColor(DF_RowPos, DF_ColPos + 1), _
                                                                                   BrightColorRatioA)
                                 End Select
@@ -1137,7 +1137,7 @@ Namespace Infrastructure
                         ElseIf DF_RowPos = DAT_ArrayCell.GetUpperBound(0) Then
                             ' This branch is reached only for the last cell of the last row, where
                             ' only this cell's own style 1 counts.
-                            If OrgMergeAppearance(DF_RowPos, DF_ColPos) = 1 Then
+                            If OrgMergeAppearance(DF_RowPos, DF_ColPos) = CellFrameAppearance.Sunken Then
 
                                 DF_ShadowLine.y1 = DF_BottomLinePoints.y1 _
                                                    - Math.Floor(DF_rectStyle.BottomWidth / 2)
@@ -1169,13 +1169,13 @@ Namespace Infrastructure
                             End If
 
                             Select Case OrgMergeAppearance(DF_RowPos + 1, DF_ColPos + 1)
-                                Case 1
+                                Case CellFrameAppearance.Sunken
                                     If DF_rectStyle.RightWidth <> 0 Then
                                         DF_PenShadow.Color = ColorLightnessChange(DF_rectStyle.RightColor, _
                                                                                   ShadowColorRatioA)
                                     End If
 
-                                Case 2
+                                Case CellFrameAppearance.Rise
                                     DF_PenShadow.Color = ColorLightnessChange(OrgMergeBackColor(DF_RowPos + 1, DF_ColPos + 1), _
                                                                               BrightColorRatioA)
                             End Select
@@ -1186,7 +1186,7 @@ Namespace Infrastructure
                     ElseIf DF_ColPos < DAT_ArrayCell.GetUpperBound(1) Then
                         ' In the last row, when a right neighbour exists, that neighbour's style 1
                         ' decides.
-                        If OrgMergeAppearance(DF_RowPos, DF_ColPos + 1) = 1 Then
+                        If OrgMergeAppearance(DF_RowPos, DF_ColPos + 1) = CellFrameAppearance.Sunken Then
                             DF_ShadowLine.y1 = DF_BottomLinePoints.y1
                             DF_ShadowLine.y2 = DF_BottomLinePoints.y1 _
                                                + Math.Ceiling(DF_rectStyle.BottomWidth / 2) - 1
@@ -1201,7 +1201,7 @@ Namespace Infrastructure
                                                DF_ShadowLine.x2, DF_ShadowLine.y2)
 
                         End If
-                    ElseIf OrgMergeAppearance(DF_RowPos, DF_ColPos) = 1 Then
+                    ElseIf OrgMergeAppearance(DF_RowPos, DF_ColPos) = CellFrameAppearance.Sunken Then
                         ' This branch is reached for the last column in any row, and only this
                         ' cell's own style 1 draws here.
                         DF_ShadowLine.y1 = DF_BottomLinePoints.y1
@@ -1260,10 +1260,10 @@ Namespace Infrastructure
                     End If
 
                     Select Case OrgMergeAppearance(DF_RowPos, DF_ColPos)
-                        Case 1
+                        Case CellFrameAppearance.Sunken
                             DF_PenShadow.Color = ColorLightnessChange(DF_rectStyle.LeftColor, _
                                                                       ShadowColorRatioA)
-                        Case 2
+                        Case CellFrameAppearance.Rise
                             DF_PenShadow.Color = ColorLightnessChange(OrgMergeBackColor(DF_RowPos, DF_ColPos), _
                                                                       BrightColorRatioA)
                     End Select
@@ -1296,10 +1296,10 @@ Namespace Infrastructure
                             End If
 
                             Select Case OrgMergeAppearance(DF_RowPos - 1, DF_ColPos)
-                                Case 1
+                                Case CellFrameAppearance.Sunken
                                     DF_PenShadow.Color = ColorLightnessChange(DF_rectStyle.LeftColor, _
                                                                               BrightColorRatioA)
-                                Case 2
+                                Case CellFrameAppearance.Rise
                                     DF_PenShadow.Color = ColorLightnessChange(OrgMergeBackColor(DF_RowPos - 1, DF_ColPos), _
                                                                               ShadowColorRatioA)
                             End Select
@@ -1331,10 +1331,10 @@ Namespace Infrastructure
                         End If
 
                         Select Case OrgMergeAppearance(DF_RowPos + 1, DF_ColPos)
-                            Case 1
+                            Case CellFrameAppearance.Sunken
                                 DF_PenShadow.Color = ColorLightnessChange(DF_rectStyle.LeftColor, _
                                                                           ShadowColorRatioA)
-                            Case 2
+                            Case CellFrameAppearance.Rise
                                 DF_PenShadow.Color = ColorLightnessChange(OrgMergeBackColor(DF_RowPos + 1, DF_ColPos), _
                                                                           BrightColorRatioA)
                         End Select
@@ -1388,10 +1388,10 @@ Namespace Infrastructure
 
 
                     Select Case OrgMergeAppearance(DF_RowPos, DF_ColPos)
-                        Case 1
+                        Case CellFrameAppearance.Sunken
                             DF_PenShadow.Color = ColorLightnessChange(DF_rectStyle.TopColor, _
                                                                       ShadowColorRatioA)
-                        Case 2
+                        Case CellFrameAppearance.Rise
                             DF_PenShadow.Color = ColorLightnessChange(OrgMergeBackColor(DF_RowPos, DF_ColPos), _
                                                                       BrightColorRatioA)
                     End Select
@@ -1424,10 +1424,10 @@ Namespace Infrastructure
                             End If
 
                             Select Case OrgMergeAppearance(DF_RowPos, DF_ColPos - 1)
-                                Case 1
+                                Case CellFrameAppearance.Sunken
                                     DF_PenShadow.Color = ColorLightnessChange(DF_rectStyle.TopColor, _
                                                                               BrightColorRatioA)
-                                Case 2
+                                Case CellFrameAppearance.Rise
                                     DF_PenShadow.Color = ColorLightnessChange(OrgMergeBackColor(DF_RowPos, DF_ColPos - 1), _
                                                                               ShadowColorRatioA)
                             End Select
@@ -1459,10 +1459,10 @@ Namespace Infrastructure
                             End If
 
                             Select Case OrgMergeAppearance(DF_RowPos, DF_ColPos + 1)
-                                Case 1
+                                Case CellFrameAppearance.Sunken
                                     DF_PenShadow.Color = ColorLightnessChange(DF_rectStyle.TopColor, _
                                                                               ShadowColorRatioA)
-                                Case 2
+                                Case CellFrameAppearance.Rise
                                     DF_PenShadow.Color = ColorLightnessChange(OrgMergeBackColor(DF_RowPos, DF_ColPos + 1), _
                                                                               BrightColorRatioA)
                             End Select

@@ -384,14 +384,14 @@ Namespace Infrastructure
                             MC_TempInt32 = CType(Math.Ceiling(DAT_ArrayCell(MC_LoopR, MC_LoopC).LeftWidth / 2R), Int32)
                             MC_AreaRect.X = MC_AreaRect.X + MC_TempInt32
                             MC_AreaRect.Width = MC_AreaRect.Width - MC_TempInt32
-                            If DAT_ArrayCell(MC_LoopR, MC_LoopC).Appearance <> 0 Then
+                            If DAT_ArrayCell(MC_LoopR, MC_LoopC).Appearance <> CellFrameAppearance.Flat Then
                                 MC_AreaRect.X = MC_AreaRect.X + 1
                                 MC_AreaRect.Width = MC_AreaRect.Width - 1
                             End If
                         End If
                         If DAT_ArrayCell(MC_LoopR, MC_LoopC).RightWidth > 0 Then
                             MC_AreaRect.Width = MC_AreaRect.Width - CType(Math.Floor(DAT_ArrayCell(MC_LoopR, MC_LoopC).RightWidth / 2R), Int32)
-                            If DAT_ArrayCell(MC_LoopR, MC_LoopC).Appearance <> 0 Then
+                            If DAT_ArrayCell(MC_LoopR, MC_LoopC).Appearance <> CellFrameAppearance.Flat Then
                                 MC_AreaRect.Width = MC_AreaRect.Width - 1
                             End If
                         End If
@@ -399,14 +399,14 @@ Namespace Infrastructure
                             MC_TempInt32 = CType(Math.Ceiling(DAT_ArrayCell(MC_LoopR, MC_LoopC).TopWidth / 2R), Int32)
                             MC_AreaRect.Y = MC_AreaRect.Y + MC_TempInt32
                             MC_AreaRect.Height = MC_AreaRect.Height - MC_TempInt32
-                            If DAT_ArrayCell(MC_LoopR, MC_LoopC).Appearance <> 0 Then
+                            If DAT_ArrayCell(MC_LoopR, MC_LoopC).Appearance <> CellFrameAppearance.Flat Then
                                 MC_AreaRect.Y = MC_AreaRect.Y + 1
                                 MC_AreaRect.Height = MC_AreaRect.Height - 1
                             End If
                         End If
                         If DAT_ArrayCell(MC_LoopR, MC_LoopC).BottomWidth > 0 Then
                             MC_AreaRect.Height = MC_AreaRect.Height - CType(Math.Floor(DAT_ArrayCell(MC_LoopR, MC_LoopC).BottomWidth / 2R), Int32)
-                            If DAT_ArrayCell(MC_LoopR, MC_LoopC).Appearance <> 0 Then
+                            If DAT_ArrayCell(MC_LoopR, MC_LoopC).Appearance <> CellFrameAppearance.Flat Then
                                 MC_AreaRect.Height = MC_AreaRect.Height - 1
                             End If
                         End If
@@ -496,14 +496,14 @@ Namespace Infrastructure
                     MC_TempInt32 = CType(Math.Ceiling(MC_MaxLeftWidth / 2R), Int32)
                     MC_AreaRect.X = MC_AreaRect.X + MC_TempInt32
                     MC_AreaRect.Width = MC_AreaRect.Width - MC_TempInt32
-                    If DAT_ArrayCell(MC_LoopR, MC_LoopC).Appearance <> 0 Then
+                    If DAT_ArrayCell(MC_LoopR, MC_LoopC).Appearance <> CellFrameAppearance.Flat Then
                         MC_AreaRect.X = MC_AreaRect.X + 1
                         MC_AreaRect.Width = MC_AreaRect.Width - 1
                     End If
                 End If
                 If MC_MaxRightWidth > 0 Then
                     MC_AreaRect.Width = MC_AreaRect.Width - CType(Math.Floor(MC_MaxRightWidth / 2R), Int32)
-                    If DAT_ArrayCell(MC_LoopR, MC_LoopC).Appearance <> 0 Then
+                    If DAT_ArrayCell(MC_LoopR, MC_LoopC).Appearance <> CellFrameAppearance.Flat Then
                         MC_AreaRect.Width = MC_AreaRect.Width - 1
                     End If
                 End If
@@ -511,14 +511,14 @@ Namespace Infrastructure
                     MC_TempInt32 = CType(Math.Ceiling(MC_MaxTopWidth / 2R), Int32)
                     MC_AreaRect.Y = MC_AreaRect.Y + MC_TempInt32
                     MC_AreaRect.Height = MC_AreaRect.Height - MC_TempInt32
-                    If DAT_ArrayCell(MC_LoopR, MC_LoopC).Appearance <> 0 Then
+                    If DAT_ArrayCell(MC_LoopR, MC_LoopC).Appearance <> CellFrameAppearance.Flat Then
                         MC_AreaRect.Y = MC_AreaRect.Y + 1
                         MC_AreaRect.Height = MC_AreaRect.Height - 1
                     End If
                 End If
                 If MC_MaxBottomWidth > 0 Then
                     MC_AreaRect.Height = MC_AreaRect.Height - CType(Math.Floor(MC_MaxBottomWidth / 2R), Int32)
-                    If DAT_ArrayCell(MC_LoopR, MC_LoopC).Appearance <> 0 Then
+                    If DAT_ArrayCell(MC_LoopR, MC_LoopC).Appearance <> CellFrameAppearance.Flat Then
                         MC_AreaRect.Height = MC_AreaRect.Height - 1
                     End If
                 End If

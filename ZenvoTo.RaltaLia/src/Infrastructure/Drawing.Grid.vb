@@ -31,7 +31,7 @@ Namespace Infrastructure
                         .Height -= 4
                 End Select
                 ' A nonzero appearance insets the area one more pixel on every side.
-                If DAT_GridFlameStyle.Appearance <> 0 Then
+                If DAT_GridFlameStyle.Appearance <> GridFrameAppearance.Flat Then
                     .X += 1
                     .Y += 1
                     .Width -= 2
