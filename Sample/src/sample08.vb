@@ -134,7 +134,6 @@ Public Class sample08
                 ' header.
                 .Values.ValueString(.Rows - 1, 0) = dtR("year").ToString
                 .Values.ValueString(.Rows - 1, 1) = dtR("CountryAllUsageAverage").ToString
-                .Values.ValueString(.Rows - 1, 1) = dtR("CountryAllUsageAverage").ToString
 
                 ' max starts at 0, so it only rises for positive values. With no rows read, the
                 ' loop below does not run and the division is never reached.

@@ -77,9 +77,7 @@ Friend Class KsBytes
 
         ' Encoding.Default is the machine's ANSI code page on .NET Framework, so the result
         ' depends on regional settings.
-        Dim tempB As Encoding = Encoding.Default
-
-        Return tempB.GetString(OriginBytes)
+        Return Encoding.Default.GetString(OriginBytes)
 
     End Function
 
@@ -96,9 +94,7 @@ Friend Class KsBytes
         ' エラーを返す
         ToBytes = Nothing
 
-        Dim tempB As Encoding = Encoding.Default
-
-        Return tempB.GetBytes(OriginString)
+        Return Encoding.Default.GetBytes(OriginString)
 
     End Function
 
@@ -254,9 +250,7 @@ Friend Class KsBytes
         Dim stream As New MemoryStream()
 
         Icon.Save(stream)
-        Dim byteArray() As Byte = stream.ToArray()
-
-        Return byteArray
+        Return stream.ToArray()
 
     End Function
 
@@ -285,9 +279,7 @@ Friend Class KsBytes
         ' Always saved as BMP, whatever the source format, so the bytes can be larger than the
         ' original file.
         Image.Save(stream, System.Drawing.Imaging.ImageFormat.Bmp)
-        Dim byteArray() As Byte = stream.ToArray()
-
-        Return byteArray
+        Return stream.ToArray()
 
     End Function
 

@@ -246,9 +246,7 @@ Friend Class ZenneRen
     ''' </summary>
     Friend Shared Function DateTimeSerial(ByVal year As Integer, ByVal month As Integer, ByVal day As Integer) As Date
 
-        Dim result As DateTime = DateSerial(year, month, day)
-
-        Return result
+        Return DateSerial(year, month, day)
 
     End Function
 
