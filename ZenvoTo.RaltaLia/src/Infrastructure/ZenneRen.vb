@@ -674,10 +674,10 @@ Namespace Infrastructure
         End Function
 
         Friend Function ToBytes(ByVal OriginString As String, ByVal codePage As Integer) As Byte()
-            ' If GetEncoding fails, encode stays Encoding.Default, so the string is encoded with
-            ' the system ANSI code page instead.
+            ' If GetEncoding fails, encode stays Nothing, the GetBytes error is resumed past, and
+            ' the function returns Nothing.
             On Error Resume Next
-            Dim encode As Encoding = Encoding.Default
+            Dim encode As Encoding
 
             encode = Encoding.GetEncoding(codePage)
             Return encode.GetBytes(OriginString)
