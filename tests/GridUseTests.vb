@@ -386,6 +386,10 @@ Public Class GridUseTests
         Assert.False(g.Cell(1, 1).CanFocus)
         g.Cols = 3
         Assert.True(g.Cell(1, 2).CanFocus)
+        ' Lowering Rows clears them the same way.
+        g.Rows = 3
+        g.Rows = 4
+        Assert.True(g.Cell(3, 1).CanFocus)
         g.FindForm.Close()
     End Sub
 

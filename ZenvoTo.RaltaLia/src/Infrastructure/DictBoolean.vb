@@ -393,14 +393,6 @@ Namespace Infrastructure
                                 End If
                             Next
                         Next
-                        For row = CKG.DicGrid.Rows - (lastIndex - firstIndex + 1) To CKG.DicGrid.Rows - 1
-                            distKey = CkgKsFunc.KeyInt64(row, col, CellKind.Row)
-                            DictionaryRC.Remove(distKey)
-                            For col = minIndex To CKG.DicGrid.Cols - 1
-                                distKey = CkgKsFunc.KeyInt64(row, col, CellKind.Cell)
-                                DictionaryA.Remove(distKey)
-                            Next
-                        Next
                     Else
                         ' Sparse path: stored keys are visited once each. Keys inside the range
                         ' are dropped, and keys after it are moved.
@@ -460,14 +452,6 @@ Namespace Infrastructure
                                 Else
                                     DictionaryA.Remove(distKey)
                                 End If
-                            Next
-                        Next
-                        For col = CKG.DicGrid.Cols - (lastIndex - firstIndex + 1) To CKG.DicGrid.Cols - 1
-                            distKey = CkgKsFunc.KeyInt64(row, col, CellKind.Column)
-                            DictionaryRC.Remove(distKey)
-                            For row = minIndex To CKG.DicGrid.Rows - 1
-                                distKey = CkgKsFunc.KeyInt64(row, col, CellKind.Cell)
-                                DictionaryA.Remove(distKey)
                             Next
                         Next
                     Else

@@ -535,12 +535,6 @@ Namespace Infrastructure
                                 End If
                             Next Col
                         Next Row
-                        For Row = CKG.DicGrid.Rows - (lastIndex - firstIndex + 1) To CKG.DicGrid.Rows - 1
-                            Me.DictionaryRC.Remove(CkgKsFunc.KeyInt64(Row, Col, CellKind.Row))
-                            For Col = 0 To CKG.DicGrid.Cols - 1
-                                Me.DictionaryA.Remove(CkgKsFunc.KeyInt64(Row, Col, CellKind.Cell))
-                            Next Col
-                        Next Row
 
                     Else
                         'Key-Indexをソート･参照の方が速い場合
@@ -612,12 +606,6 @@ Namespace Infrastructure
                                     Me.DictionaryA.Remove(CkgKsFunc.KeyInt64(Row, Col - (lastIndex - firstIndex + 1), _
                                              CellKind.Cell))
                                 End If
-                            Next Row
-                        Next Col
-                        For Col = CKG.DicGrid.Cols - (lastIndex - firstIndex + 1) To CKG.DicGrid.Cols - 1
-                            Me.DictionaryRC.Remove(CkgKsFunc.KeyInt64(Row, Col, CellKind.Column))
-                            For Row = 0 To CKG.DicGrid.Rows - 1
-                                Me.DictionaryA.Remove(CkgKsFunc.KeyInt64(Row, Col, CellKind.Cell))
                             Next Row
                         Next Col
 

@@ -716,6 +716,12 @@ Namespace Infrastructure
             If (bitFlg And CKG.DicMultiLine.BitFlg) <> 0 Then
                 CKG.DicMultiLine.DelByDicIndex(key)
             End If
+            If (bitFlg And CKG.DicCanFocus.BitFlg) <> 0 Then
+                CKG.DicCanFocus.DelByDicIndex(key)
+            End If
+            If (bitFlg And CKG.DicWallPaperMethod.BitFlg) <> 0 Then
+                CKG.DicWallPaperMethod.DelByDicIndex(key)
+            End If
         End Sub
 
         ''' <summary>
