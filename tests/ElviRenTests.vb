@@ -77,6 +77,10 @@ Public Class ElviRenTests
         Assert.Equal(Bits(img, 10), Bits(img, 48)) ' bars rows 10..50, text from row 49
         Assert.Equal("10", Bits(img, 50)(20) & Bits(img, 51)(20))
         Assert.Matches("[1?]", Bits(img, 53)) ' value text below the bars
+        ' SHIFT in set B takes one character from set A: start B 104, SHIFT 98, tab 73, a 65;
+        ' check (104 + 98 + 73 x 2 + 65 x 3) Mod 103 = 28.
+        img = New CODE128 With {.StartChar = CodeSets.CodeB, .EscapeChar = "*"}.DrawBarCode("*SHIFT*" & vbTab & "a")
+        Assert.Equal(R("211214 411311 142112 121124 322112 2331112"), Runs(Bits(img, 30)))
     End Sub
 
     <Fact>

@@ -714,7 +714,7 @@ Public Class BarCode
                             Case CodeSets.CodeA
                                 codeSet = CodeSets.CodeB
                             Case CodeSets.CodeB
-                                codeSet = CodeSets.CodeC
+                                codeSet = CodeSets.CodeA
                         End Select
                 End Select
 
