@@ -175,6 +175,11 @@ Public Class GridUseTests
         Mouse(g, "OnMouseMove", New Point(rc.Right - 2, rc.Top + 1))
         Assert.True(pop.Visible)
         Assert.Equal(g.Cell(r, 1).Comment, pop.Text)
+        ' Losing the focus shrinks the popup to its text box; regaining it restores the border.
+        Dim box = pop.FloatingTextBox, before = box.TextBox.Bounds
+        Raise(box.TextBox, "OnLostFocus", EventArgs.Empty)
+        Raise(box.TextBox, "OnGotFocus", EventArgs.Empty)
+        Assert.Equal(before, box.TextBox.Bounds)
         pop.FloatingTextBox.TextBox.Text = "edited"
         Click(g, Mid(g, 2, 2))
         Assert.False(pop.Visible)

@@ -345,13 +345,15 @@ Imports System.Drawing.Drawing2D
     Private MyRect As Rectangle
     Private IsLostFocus As Boolean
     Private Sub TextBox1_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextBox1.GotFocus
-        ' Saved bounds are restored only after a LostFocus has recorded them. Otherwise the
-        ' control keeps its current size and position.
+        ' Saved bounds are restored only after a LostFocus has recorded them, and the text box
+        ' goes back inside the border. Otherwise the control keeps its current size and position.
         If IsLostFocus Then
             Me.Top = MyRect.Top
             Me.Left = MyRect.Left
             Me.Height = MyRect.Height
             Me.Width = MyRect.Width
+            TextBox1.Top = BorderAreaWidthA
+            TextBox1.Left = BorderAreaWidthA
             IsLostFocus = False
         End If
 
