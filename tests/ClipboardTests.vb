@@ -84,6 +84,13 @@ Public Class ClipboardTests
         Assert.Equal("q", CStr(g.Cell(6, 2).Value))
         Assert.NotEqual(Color.Red.ToArgb, g.Cell(6, 1).BackColor.ToArgb)
         Assert.Equal("a", CStr(g.Cell(1, 1).Value))
+        ' The same through Values, where no copy has ever been put on record.
+        Using k = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\ZenvoTo\RaltaLia", True)
+            k.DeleteValue("ClipFile", False)
+        End Using
+        Clipboard.SetText("r" & vbCrLf)
+        g.Values.FromClipBoard(6, 1, False, True, False)
+        Assert.Equal("r", CStr(g.Cell(6, 1).Value))
         g.FindForm.Close()
     End Sub
 

@@ -597,7 +597,7 @@ Public Class KsClipboard
 		Dim CopyDataArray(,) As CopyData
 
 		Dim MyClipFile As String = _
-						RegRaltaLia.GetValue("ClipFile").ToString
+						RegRaltaLia.GetValue("ClipFile", "").ToString
 		Dim MyClipSeq As Integer = _
 						RegRaltaLia.GetValue(MyClipFile)
 		Dim MyClipTime As DateTime = _
