@@ -129,9 +129,9 @@ Public Class sample15
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         Me.DataArray = Me.RaltaLia1.Values.ToArray
-        ' Enters the debugger right after the copy is taken, so DataArray can be examined before
-        ' it is loaded back.
-        Call System.Diagnostics.Debugger.Break()
+        ' Enters the debugger, when one is attached, right after the copy is taken, so DataArray
+        ' can be examined before it is loaded back.
+        If System.Diagnostics.Debugger.IsAttached Then Call System.Diagnostics.Debugger.Break()
     End Sub
 
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
